@@ -3,7 +3,6 @@ Imports BMD2Net, WRDB, System.IO, System.Text
 Partial Public Class frmFenreTia
     Inherits Form
 
-    Private WithEvents dta As clsDataSource
 
     Private Sub mnuExtractMerged_Click(sender As Object, e As EventArgs) Handles mnuExtractMerged.Click
 

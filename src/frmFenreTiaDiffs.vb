@@ -11,9 +11,6 @@ Partial Public Class frmFenreTia
 
     Dim lstDta As New List(Of clsDataSource)
 
-    Private Property dta As clsDataSource
-    Friend Property SelectedSeg As String
-    Friend Property SelectedVar As String
 
     Private Options As New clsOptions
 
