@@ -383,7 +383,7 @@ Partial Public Class frmFenreTia
                     .Nodes.Add(String.Format("Last: {0}", dta.Time(dta.NumTimes - 1).ToString("MM/dd/yyyy HH:mm")))
                 ElseIf .Text.StartsWith("Descriptions") Then
                     .Nodes.Clear()
-                    For j As Integer = 0 To dta.NumDescriptions() - 1
+                    For j As Integer = 0 To dta.Descriptions().Length - 1
                         .Nodes.Add(dta.Descriptions()(j))
                     Next
                 ElseIf .Text.StartsWith("Flow Paths") Then
