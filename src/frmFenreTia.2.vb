@@ -530,7 +530,7 @@ Partial Public Class frmFenreTia
                     ' FilterIndex is 1-based: 1 maps to bmd, 2 to bmd2.
                     Dim Ext As String = CStr(Choose(.FilterIndex, "bmd", "bmd2"))
                     Dim FileName As String = System.IO.Path.ChangeExtension(.FileName, Ext)
-                    ExtractDifferences(.FileName)
+                    ExtractDifferences(FileName)
                 End If
             End With
             sfd.Dispose()
