@@ -153,8 +153,7 @@ Public Class ExtractTests
         OpenPair(main, True)
         main.SelectAll()
         Dim output As String = TempName("")
-        FileNames.Enqueue(output)
-        FileType = 2
+        FileNames.Enqueue("2|" & output)
         main.mnuExtractDifferences.PerformClick()
         Assert.Equal(output & ".bmd2", main.cboDta.Text)
         With main.dta

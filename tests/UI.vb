@@ -15,10 +15,9 @@ Friend Module UI
     Friend Answer As Func(Of Form, DialogResult?)
     ''' <summary>The text of every message box and error window that was answered.</summary>
     Friend ReadOnly Messages As New List(Of String)
-    ''' <summary>The file names typed into file dialogs, in order.</summary>
+    ''' <summary>The file names typed into file dialogs, in order; "N|name" also picks the
+    ''' dialog's Nth (1-based) file type.</summary>
     Friend ReadOnly FileNames As New Queue(Of String)
-    ''' <summary>The 1-based file type chosen in the next file dialog (0 keeps it).</summary>
-    Friend FileType As Integer
     Private WithEvents Ticker As Timer
 
     Private Function Field(obj As Object, name As String) As Object
@@ -46,8 +45,9 @@ Friend Module UI
                     If FileNames.Count = 0 Then Continue For
                     frm.Tag = "answered"
                     Dim dlg As Object = Field(frm, "owner")
-                    If FileType > 0 Then CType(Field(dlg, "fileTypeComboBox"), ComboBox).SelectedIndex = FileType - 1
-                    CType(Field(dlg, "fileNameComboBox"), ComboBox).Text = FileNames.Dequeue
+                    Dim name As String() = FileNames.Dequeue.Split("|"c)
+                    If name.Length = 2 Then CType(Field(dlg, "fileTypeComboBox"), ComboBox).SelectedIndex = CInt(name(0)) - 1
+                    CType(Field(dlg, "fileNameComboBox"), ComboBox).Text = name.Last
                     CType(Field(dlg, "openSaveButton"), Button).PerformClick()
                 Case Else
                     If frm.Modal AndAlso Answer IsNot Nothing Then
@@ -60,7 +60,7 @@ Friend Module UI
 
     ''' <summary>Starts the program's main window as My.Application does, with no batch to run.</summary>
     Friend Function Start() As frmFenreTia
-        Messages.Clear() : FileNames.Clear() : FileType = 0 : Answer = Nothing
+        Messages.Clear() : FileNames.Clear() : Answer = Nothing
         Ticker = New Timer With {.Interval = 100, .Enabled = True}
         Dim main As New frmFenreTia
         main.Show()
@@ -152,8 +152,8 @@ Friend Module UI
         For t As Integer = 0 To times - 1
             Dim m As Date = Seed.AddHours(t)
             sb.AppendLine($"{m.Year} {m.Month} {m.Day} {m.Hour} {m.Minute} {m.Second}")
-            For seg As Integer = 0 To segments.Length - 1
-                Dim time As Integer = t
+            For s As Integer = 0 To segments.Length - 1
+                Dim time As Integer = t, seg As Integer = s
                 sb.AppendLine(String.Join(" ", Enumerable.Range(0, constTypes.Length).Select(Function(v) Value(time, seg, v).ToString(Globalization.CultureInfo.InvariantCulture))))
             Next
         Next

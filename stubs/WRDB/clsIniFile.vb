@@ -16,13 +16,13 @@ Namespace WRDB.IniFile
         Public Sub New(FileName As String, CreateIfMissing As Boolean)
             Me.FileName = FileName
             Parser.Parser.Configuration.CaseInsensitive = True
-            Parser.Parser.Configuration.AssigmentSpacer = ""
             If IO.File.Exists(FileName) Then
                 Data = Parser.ReadFile(FileName)
             Else
                 Data = New IniDataCaseInsensitive
                 If CreateIfMissing Then IO.File.WriteAllText(FileName, "")
             End If
+            Data.Configuration.AssigmentSpacer = ""
         End Sub
 
         Public Function GetSectionNames() As List(Of String)

@@ -1,0 +1,142 @@
+Imports System.IO
+Imports Xunit
+
+''' <summary>Save for Batch, Run Batch (menu and command line) and the Aggregate dialog.</summary>
+Public Class BatchTests
+
+    Private Shared ReadOnly Segs As String() = {"SEG1", "SEG2", "SEG3"}
+    Private Shared ReadOnly Vars As String() = {"DO", "TEMP"}
+
+    Private Shared Function WriteBatch(lines As String) As String
+        Dim batch As String = TempName(".fenretia")
+        File.WriteAllText(batch, lines)
+        Return batch
+    End Function
+
+    Private Shared Function Dates(first As Date, last As Date) As String
+        Return first.ToString & "," & last.ToString
+    End Function
+
+    <Fact>
+    Public Sub SaveForBatchThenRunBatchExtractsTheSelection()
+        Dim main As frmFenreTia = Start()
+        main.OpenDta(WriteBmd(Segs, Vars, 5))
+        main.lstSegments.ClearSelected() : main.lstSegments.SetSelected(1, True) : main.lstSegments.SetSelected(2, True)
+        main.lstVariables.ClearSelected() : main.lstVariables.SetSelected(1, True)
+        main.dtStarting.Value = Seed.AddHours(1) : main.dtEnding.Value = Seed.AddHours(3)
+        Dim batch As String = TempName(".fenretia"), csv As String = TempName(".csv")
+        FileNames.Enqueue(batch) : FileNames.Enqueue("4|" & csv)
+        Answer = Function(frm)
+                     CType(frm, frmSelectOption).btnOption1.PerformClick()
+                     Return Nothing
+                 End Function
+        main.mnuFileSaveBatch.PerformClick()
+        Dim ini As String() = File.ReadAllLines(batch)
+        Assert.Contains("Segments=SEG2,SEG3", ini)
+        Assert.Contains("Operation=EXTRACT", ini)
+        Assert.False(File.Exists(csv))
+
+        main.mnuFileCloseAll.PerformClick()
+        FileNames.Enqueue(batch)
+        main.mnuFileRunBatch.PerformClick()
+        Dim lines As String() = File.ReadAllLines(csv)
+        Assert.Equal("Date_Time,SEG2-TEMP,SEG3-TEMP", lines(0))
+        Assert.Equal($"{Seed.AddHours(3):MM/dd/yyyy HH:mm},{Value(3, 1, 1)},{Value(3, 2, 1)}", lines.Last)
+        Assert.Equal(4, lines.Length)
+        Finish(main)
+    End Sub
+
+    <Fact>
+    Public Sub MalformedBatchWarns()
+        Dim main As frmFenreTia = Start()
+        FileNames.Enqueue(WriteBatch("Input=x"))
+        main.mnuFileRunBatch.PerformClick()
+        Assert.Contains("The FenreTia batch file is not in the expected format. Please recreate it.", Messages)
+        FileNames.Enqueue(WriteBatch("[General]" & vbLf & "Input=" & WriteBmd(Segs, Vars, 2) & vbLf & "FileFormat=3" & vbLf & "Dates=yesterday"))
+        main.mnuFileRunBatch.PerformClick()
+        Assert.Contains("Invalid entry for dates: yesterday", Messages)
+        Finish(main)
+    End Sub
+
+    <Fact>
+    Public Sub CommandLineBatchRunsAndCloses()
+        Dim csv As String = TempName(".csv")
+        Dim batch As String = WriteBatch($"[General]
+Input={WriteBmd(Segs, Vars, 4)}
+Output={csv}
+FileFormat=3
+Segments=SEG1
+Variables=DO
+Dates={Dates(Seed, Seed.AddHours(3))}
+Operation=EXTRACT
+")
+        Dim exe As String = GetType(frmFenreTia).Assembly.Location
+        Using p As Process = Process.Start(New ProcessStartInfo("mono", $"""{exe}"" ""{batch}""") With {.UseShellExecute = False})
+            Assert.True(p.WaitForExit(60000), "the program did not close after the batch")
+        End Using
+        Assert.Equal({"Date_Time,SEG1-DO"}.Concat(Enumerable.Range(0, 4).Select(Function(t) $"{Seed.AddHours(t):MM/dd/yyyy HH:mm},{Value(t, 0, 0)}")), File.ReadAllLines(csv))
+    End Sub
+
+    <Fact>
+    Public Sub AggregateBatchGroupsSegmentsAndAveragesEachDay()
+        Dim main As frmFenreTia = Start()
+        Dim csv As String = TempName(".csv")
+        FileNames.Enqueue(WriteBatch($"[General]
+Input={WriteBmd(Segs, Vars, 48)}
+Output={csv}
+FileFormat=3
+Segments=
+Variables=
+Dates={Dates(Seed, Seed.AddHours(47))}
+Operation=AGGREGATE
+[LastBatch]
+dgSegments=SEG1,g1;SEG2,g1;
+dgVariables=DO,Arithmetic Mean;
+cboWeightingVar=None
+cboAggregation=Days
+cboMonth1=
+cboDay1=
+cboMonth2=
+cboDay2=
+cboAssignedDateTime=Beginning of aggregation period
+"))
+        main.mnuFileRunBatch.PerformClick()
+        ' Hour t holds 100t + 0.5 in SEG1 and 100t + 10.5 in SEG2: their mean over each day.
+        Assert.Equal({"Date_Time,G1-DO", $"{Seed:MM/dd/yyyy HH:mm},1155.5", $"{Seed.AddDays(1):MM/dd/yyyy HH:mm},3555.5"}, File.ReadAllLines(csv))
+        Assert.Single(main.cboDta.Items)
+        Finish(main)
+    End Sub
+
+    <Fact>
+    Public Sub AggregationSettingsSaveAndLoadByName()
+        Dim main As frmFenreTia = Start()
+        main.OpenDta(WriteBmd(Segs, Vars, 4))
+        Dim frm As New frmCalcAggregate(main.dta)
+        frm.Show(main)
+        Pump()
+        Dim name As String = "Test " & Guid.NewGuid.ToString("N")
+        frm.dgSegments(1, 0).Value = "UPPER" : frm.dgSegments(1, 1).Value = "UPPER" : frm.dgSegments(1, 2).Value = ""
+        frm.dgVariables(1, 1).Value = "Median"
+        frm.cboAggregation.Text = "Weeks"
+        Answer = Function(dlg)
+                     If dlg.GetType Is GetType(Form) Then       ' the InputBox asking for the name
+                         dlg.Controls.OfType(Of TextBox).Single.Text = name
+                         dlg.Controls.OfType(Of Button).First(Function(b) b.Text = "OK").PerformClick()
+                     ElseIf TypeOf dlg Is frmSelect Then
+                         CType(dlg, frmSelect).lstItems.SelectedItem = name
+                         Return DialogResult.OK
+                     End If
+                     Return Nothing
+                 End Function
+        frm.btnSave.PerformClick()
+        GetType(frmCalcAggregate).GetMethod("lnkReset_Click", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(frm, {frm.lnkReset, EventArgs.Empty})
+        Assert.Equal("SEG3", frm.dgSegments(1, 2).Value)
+        frm.btnLoad.PerformClick()
+        Assert.Equal({"UPPER", "UPPER", ""}, Enumerable.Range(0, 3).Select(Function(r) CStr(TestNull(frm.dgSegments(1, r).Value, ""))))
+        Assert.Equal("Median", frm.dgVariables(1, 1).Value)
+        Assert.Equal("Weeks", frm.cboAggregation.Text)
+        frm.Close()
+        Finish(main)
+    End Sub
+
+End Class
