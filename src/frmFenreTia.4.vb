@@ -435,9 +435,10 @@ Partial Public Class frmFenreTia
         frm.pgFenreTia.SelectedObject = objOptions
         If frm.ShowDialog() = Windows.Forms.DialogResult.OK Then
             Options = objOptions.Clone()
-            Options.SetProperties()
             frm.Dispose()
         End If
+        ' Cloning pushed the defaults into the libraries, so the kept settings are pushed again.
+        Options.SetProperties()
         frm = Nothing
     End Sub
 

@@ -338,9 +338,9 @@ Public Class frmSummaryRpt
                                 .AppendTableRow("Count:", stats(0).Count.ToString("N0"), stats(1).Count.ToString("N0"))
                                 .AppendTableRow("Mean:", stats(0).Mean.ToString("N3"), stats(1).Mean.ToString("N3"))
                                 ' The percentile array is read by position: 0 = 5 %tile, 1 = 10
-                                ' %tile, 10 = median, 17 = 90 %tile, 18 = 95 %tile. Any change to
+                                ' %tile, 9 = median, 17 = 90 %tile, 18 = 95 %tile. Any change to
                                 ' what CalcStats fills must keep these positions.
-                                .AppendTableRow("Median:", stats(0).Percentiles(10).ToString("N3"), stats(1).Percentiles(10).ToString("N3"))
+                                .AppendTableRow("Median:", stats(0).Percentiles(9).ToString("N3"), stats(1).Percentiles(9).ToString("N3"))
                                 .AppendTableRow("Std Dev:", stats(0).StdDev.ToString("N3"), stats(1).StdDev.ToString("N3"))
                                 .AppendTableRow("Min:", stats(0).Min.ToString("N3"), stats(1).Min.ToString("N3"))
                                 .AppendTableRow("Max:", stats(0).Max.ToString("N3"), stats(1).Max.ToString("N3"))
@@ -358,7 +358,7 @@ Public Class frmSummaryRpt
                             Else
                                 .AppendTableRow("Count:", stats(0).Count.ToString("N0"))
                                 .AppendTableRow("Mean:", stats(0).Mean.ToString("N3"))
-                                .AppendTableRow("Median:", stats(0).Percentiles(10).ToString("N3"))
+                                .AppendTableRow("Median:", stats(0).Percentiles(9).ToString("N3"))
                                 .AppendTableRow("Std Dev:", stats(0).StdDev.ToString("N3"))
                                 .AppendTableRow("Min:", stats(0).Min.ToString("N3"))
                                 .AppendTableRow("Max:", stats(0).Max.ToString("N3"))
@@ -382,7 +382,7 @@ Public Class frmSummaryRpt
                             .AppendTableCell(Station)
                             .AppendTableCell(stats(0).Mean.ToString("N3"))
                             If chkGeoMeans.Checked Then .AppendTableCell(geomean(0).ToString("N3"))
-                            .AppendTableCell(stats(0).Percentiles(10).ToString("N3"))
+                            .AppendTableCell(stats(0).Percentiles(9).ToString("N3"))
                             .AppendTableCell(stats(0).Percentiles(0).ToString("N3"))
                             .AppendTableCell(stats(0).Percentiles(18).ToString("N3"))
                             If chkFlowWeighted.Checked Then
@@ -395,7 +395,7 @@ Public Class frmSummaryRpt
                             If IsComparison Then
                                 .AppendTableCell(stats(1).Mean.ToString("N3"))
                                 If chkGeoMeans.Checked Then .AppendTableCell(geomean(1).ToString("N3"))
-                                .AppendTableCell(stats(1).Percentiles(10).ToString("N3"))
+                                .AppendTableCell(stats(1).Percentiles(9).ToString("N3"))
                                 .AppendTableCell(stats(1).Percentiles(0).ToString("N3"))
                                 .AppendTableCell(stats(1).Percentiles(18).ToString("N3"))
                                 If chkFlowWeighted.Checked Then
