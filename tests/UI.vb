@@ -13,6 +13,8 @@ Friend Module UI
 
     ''' <summary>Fills in a dialog and returns how it is closed; Nothing leaves it open.</summary>
     Friend Answer As Func(Of Form, DialogResult?)
+    ''' <summary>Whether a question (a message with OK and Cancel) is answered OK.</summary>
+    Friend Confirm As Boolean
     ''' <summary>The text of every message box and error window that was answered.</summary>
     Friend ReadOnly Messages As New List(Of String)
     ''' <summary>The file names typed into file dialogs, in order; "N|name" also picks the
@@ -36,7 +38,7 @@ Friend Module UI
                 Case "MessageBoxForm"
                     frm.Tag = "answered"
                     Messages.Add(CStr(Field(frm, "msgbox_text")))
-                    frm.DialogResult = If(Messages.Last.Contains("?"), DialogResult.Cancel, DialogResult.OK)
+                    frm.DialogResult = If(Messages.Last.Contains("?") AndAlso Not Confirm, DialogResult.Cancel, DialogResult.OK)
                 Case "frmError"
                     frm.Tag = "answered"
                     Messages.Add("Error: " & frm.Controls.Find("txtErrorDescription", True)(0).Text)
@@ -60,7 +62,7 @@ Friend Module UI
 
     ''' <summary>Starts the program's main window as My.Application does, with no batch to run.</summary>
     Friend Function Start() As frmFenreTia
-        Messages.Clear() : FileNames.Clear() : Answer = Nothing
+        Messages.Clear() : FileNames.Clear() : Answer = Nothing : Confirm = False
         Ticker = New Timer With {.Interval = 100, .Enabled = True}
         Dim main As New frmFenreTia
         main.Show()
