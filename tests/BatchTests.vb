@@ -4,9 +4,6 @@ Imports Xunit
 ''' <summary>Save for Batch, Run Batch (menu and command line) and the Aggregate dialog.</summary>
 Public Class BatchTests
 
-    Private Shared ReadOnly Segs As String() = {"SEG1", "SEG2", "SEG3"}
-    Private Shared ReadOnly Vars As String() = {"DO", "TEMP"}
-
     Private Shared Function WriteBatch(lines As String) As String
         Dim batch As String = TempName(".fenretia")
         File.WriteAllText(batch, lines)

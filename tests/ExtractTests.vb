@@ -4,9 +4,6 @@ Imports Xunit
 ''' <summary>Extracting selected, merged and differenced data, and the differences dataset.</summary>
 Public Class ExtractTests
 
-    Private Shared ReadOnly Segs As String() = {"SEG1", "SEG2", "SEG3"}
-    Private Shared ReadOnly Vars As String() = {"DO", "TEMP"}
-
     ''' <summary>Selects SEG3 and SEG1, TEMP, and the hours 1 to 3, as a user would.</summary>
     Private Shared Sub SelectSome(main As frmFenreTia)
         main.lstSegments.ClearSelected()

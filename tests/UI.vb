@@ -94,6 +94,9 @@ Friend Module UI
     End Function
 
     Friend ReadOnly Seed As New Date(2020, 1, 1)
+    ''' <summary>The segments and variables of the test files.</summary>
+    Friend ReadOnly Segs As String() = {"SEG1", "SEG2", "SEG3"}
+    Friend ReadOnly Vars As String() = {"DO", "TEMP"}
 
     ''' <summary>Writes a .bmd file with the program's own clsBMD: hourly times from Seed.</summary>
     Friend Function WriteBmd(segments() As String, variables() As String, times As Integer, Optional start As Date = Nothing) As String

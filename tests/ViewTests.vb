@@ -4,9 +4,6 @@ Imports Xunit
 ''' <summary>Summary Report, Options, filters, Select All, Close and Exit, Help and the error window.</summary>
 Public Class ViewTests
 
-    Private Shared ReadOnly Segs As String() = {"SEG1", "SEG2", "SEG3"}
-    Private Shared ReadOnly Vars As String() = {"DO", "TEMP"}
-
     ''' <summary>Opens the Summary Report from the View menu and returns the report it computes.</summary>
     Private Shared Function Report(main As frmFenreTia, station As String, parameter As String) As String
         Dim html As String = Nothing

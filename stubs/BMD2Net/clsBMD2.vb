@@ -64,6 +64,7 @@ Namespace BMD2Net
         Private FramesOffset As Long
         Private SeriesOffset As Long
         Private Cancelled As Boolean
+        Private FramesEnded As Boolean
         Private SegVarMin(,), SegVarMax(,) As Single
 
         Public ReadOnly Property SeedMoment As Date
@@ -365,6 +366,7 @@ Namespace BMD2Net
             Dim w As New BinaryWriter(fs)
             w.Write(NumMoments)
             w.Flush()
+            FramesEnded = True
             If Optimization = enumOptimization.OnClose Then WriteSeries()
         End Sub
 
@@ -406,14 +408,7 @@ Namespace BMD2Net
 
         Public Sub Close()
             If fs Is Nothing Then Return
-            If Writing Then
-                Dim count As Integer = 0
-                If FramesOffset > 0 Then
-                    fs.Position = HeaderSize - 12
-                    count = New BinaryReader(fs).ReadInt32
-                End If
-                If count <> NumMoments OrElse FramesOffset = 0 Then EndFrames()
-            End If
+            If Writing AndAlso Not FramesEnded Then EndFrames()
             fs.Close()
             fs = Nothing
         End Sub

@@ -88,14 +88,15 @@ Namespace HTMLBuilder
             html.Append("</table>")
         End Sub
 
-        Private Shared Function Heading(Text As String, ColSpan As Integer, RowSpan As Integer, CellWidth As Integer, Units As enumWidthUnits, ForeColor As enumColors, BackColor As enumColors) As String
+        Private Shared Function Heading(Text As String, ColSpan As Integer, RowSpan As Integer, CellWidth As Integer, Units As enumWidthUnits, ForeColor As enumColors, BackColor As enumColors, Optional Alignment As String = "") As String
             Dim spans As String = If(ColSpan > 1, $" colspan=""{ColSpan}""", "") & If(RowSpan > 1, $" rowspan=""{RowSpan}""", "")
+            If Alignment <> "" Then spans = $" align=""{Alignment}""" & spans
             Return $"<th{spans}{Width(CellWidth, Units)} style=""color:{ForeColor.ToString.ToLower};background-color:{BackColor.ToString.ToLower}"">{Encode(Text)}</th>"
         End Function
 
         ''' <summary>Declares a column: its heading joins the heading row written before the first body row.</summary>
         Public Sub AppendTableColumn(Text As String, HeadingAlign As enumAlign, CellAlign As enumAlign, ColumnWidth As Integer, Units As enumWidthUnits, ForeColor As enumColors, BackColor As enumColors)
-            columns.Add(Heading(Text, 1, 1, ColumnWidth, Units, ForeColor, BackColor).Replace("<th", $"<th align=""{Align(HeadingAlign)}"""))
+            columns.Add(Heading(Text, 1, 1, ColumnWidth, Units, ForeColor, BackColor, Align(HeadingAlign)))
             columnAligns.Add(CellAlign)
         End Sub
 
