@@ -121,8 +121,8 @@ Public Class clsBMD : Implements IDisposable
                         ReDim _SegmentNames(5)
                     End If
                     If (.NumVars > 0 And .NumSegments > 0) Then
-                        ReDim _MinOverVarSegs(.NumVars - 1, .NumSegments - 1)
-                        ReDim _MaxOverVarSegs(.NumVars - 1, .NumSegments - 1)
+                        ' The statistics start as the Num* setters start them.
+                        ResetMinMax()
                     End If
                     If (.NumTimes > 0) Then
                         ReDim _Times(.NumTimes - 1)

@@ -378,8 +378,7 @@ Public Class clsDataSource
                 Return (BMD2.VariableNames.ToArray)
             Case enumDataType.HYD
                 For i As Integer = 0 To HYD.NumSegmentConsts - 1
-                    ' HYD names are produced with CStr here but with ToString in VarName.
-                    lst.Add(CStr(HYD.SegmentConstType(i)))
+                    lst.Add(HYD.SegmentConstType(i).ToString)
                 Next
         End Select
         Return (lst.ToArray)
@@ -451,8 +450,7 @@ Public Class clsDataSource
             Case enumDataType.BMD2
                 Return (BMD2.VariableIndex(VarName))
             Case enumDataType.HYD
-                ' HYD has no name lookup, so every name maps to index 0.
-                Return (0)
+                Return (Array.IndexOf(VarNames, VarName))
             Case Else
                 Return ("")
         End Select
@@ -468,7 +466,7 @@ Public Class clsDataSource
             Case enumDataType.BMD2
                 Return (BMD2.SegmentIndex(SegmentName))
             Case enumDataType.HYD
-                Return (0)
+                Return (Array.IndexOf(SegmentNames, SegmentName))
             Case Else
                 Return ("")
         End Select

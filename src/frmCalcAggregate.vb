@@ -282,6 +282,9 @@ Public Class frmCalcAggregate
             Next
         End With
         With dgVariables
+            ' The current cell is being edited (EditOnEnter); ending that edit first keeps its
+            ' editor from writing the old operation back over the loaded one.
+            .EndEdit()
             Dim rcwhash As New Dictionary(Of String, String)
             Dim vals() As String = ini.GetKeyText(SettingName, .Name).Split(";")
             For Each v As String In vals

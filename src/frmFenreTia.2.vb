@@ -375,10 +375,10 @@ Partial Public Class frmFenreTia
     End Sub
 
     Private Sub frmFenreTia_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
+        FenreTiaForm = Me
         ' Restore size and location
         GetWindowPos("FenreTia", Me)
         dgvBMD = New DGVEditor(dgBMD, Nothing, Nothing, Nothing)
-        FenreTiaForm = Me
     End Sub
 
     Private Sub frmFenreTia_Shown(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Shown

@@ -91,8 +91,8 @@ Partial Public Class frmFenreTia
                     Dim maxSegVar As Integer = -1
 
                     IsCancelled = False
-                    ' Compare the first two loaded files off the UI thread. Only increases of file
-                    ' 1 over file 0 count; a drop of any size never becomes the maximum.
+                    ' Compare the first two loaded files off the UI thread. The largest difference in
+                    ' size, up or down, is kept with its sign.
                     Await Task.Run(Sub()
                                        Dim numSegs As Integer = CInt(lstDta(0).NumSegments - 1)
                                        Dim numVars As Integer = CInt(lstDta(0).NumVars - 1)
@@ -108,7 +108,7 @@ Partial Public Class frmFenreTia
                                            Parallel.For(0, numSegs + 1, Sub(s As Integer)
                                                                             For v As Integer = 0 To numVars
                                                                                 Dim delta As Single = conc1(s, v) - conc0(s, v)
-                                                                                If delta > maxDeltaVar Then
+                                                                                If Math.Abs(delta) > Math.Abs(maxDeltaVar) Then
                                                                                     maxDeltaVar = delta
                                                                                     maxSegInx = s
                                                                                     maxSegVar = v
@@ -125,7 +125,7 @@ Partial Public Class frmFenreTia
                     ' maximum is never shown.
                     If IsCalculated And Not IsCancelled Then
                         Dim strMsg As String = "Files identical"
-                        ' maxSegVar stays -1 when no value in file 1 exceeded file 0 at any
+                        ' maxSegVar stays -1 when no value in file 1 differs from file 0 at any
                         ' compared time.
                         If Not maxSegVar = -1 Then strMsg = dta.VarName(maxSegVar) & " at " & dta.SegmentName(maxSegInx)
                         tvInfo.Nodes.Add(String.Format("{0}: {1:N3} ({2})", "Max. Difference:", maxDeltaVar, strMsg))

@@ -270,7 +270,7 @@ Partial Public Class frmFenreTia
                                 ConcOut(VarCounter, SegCounter) -= Conc2(Segs(SegCounter), Vars(VarCounter))
                             Next
                         Next
-                        .SetNextFrame(dta.Time(J0), ConcOut)
+                        .SetNextFrame(lstDta(0).Time(J0), ConcOut)
                         ' Progress is counted in tenths of a percent. For example, step 500 of
                         ' 2000 gives 250, so the bar shows 25.
                         Dim J0Percent As Integer = CInt((J0 - StartingIndex) * 1000 / (EndingIndex - StartingIndex + 1))

@@ -250,14 +250,14 @@ Public Class frmSummaryRpt
                         For i As Integer = 0 To 1
                             If dta(i) Is Nothing Then Exit For
                             Dim sngarr As New List(Of Double)
+                            Dim startindex As Long, endindex As Long
                             With dta(i)
-                                Dim j As Long, startindex As Long, endindex As Long
-                                ' Both indexes are clamped to NumTimes, and the step at
-                                ' TimeIndex(end) is excluded. Example: NumTimes 100, start index
-                                ' 10 and end index 150 give steps 10..99, which is 90 values. If
-                                ' the start is at or beyond NumTimes the loop adds nothing.
+                                Dim j As Long
+                                ' Both indexes are clamped to the time steps, and the steps at
+                                ' both dates are included. If the start is at or beyond NumTimes
+                                ' the loop adds nothing.
                                 startindex = Math.Min(.NumTimes, .TimeIndex(FenreTiaForm.dtStarting.Value))
-                                endindex = Math.Min(.NumTimes, .TimeIndex(FenreTiaForm.dtEnding.Value)) - 1
+                                endindex = Math.Min(.NumTimes - 1, .TimeIndex(FenreTiaForm.dtEnding.Value))
                                 For j = startindex To endindex
                                     sngarr.Add(.Conc(.VarIndex(Parameter), .SegmentIndex(Station), j))
                                 Next
@@ -272,7 +272,7 @@ Public Class frmSummaryRpt
                                     With dta(i)
                                         Dim sum_weight As Double = 0.0, sum_wtdconc As Double = 0.0, sum_logconc As Double = 0.0, sum_logconcwtd As Double = 0.0
                                         For j As Integer = 0 To sngarr.Count - 1
-                                            Dim Weight As Double = .Conc(.VarIndex(cboFlow.Text), .SegmentIndex(Station), j)
+                                            Dim Weight As Double = .Conc(.VarIndex(cboFlow.Text), .SegmentIndex(Station), startindex + j)
                                             sum_weight += Weight
                                             sum_wtdconc += sngarr(j) * Weight
                                             ' Zero or negative values are replaced by 1, so their
@@ -311,10 +311,8 @@ Public Class frmSummaryRpt
                                     End With
                                 Next
                             Next
-                            ' Both extremes start at 0, so MinError is never above 0 and MaxError
-                            ' is never below 0. Example: if every difference lies between 2 and 5,
-                            ' MinError is reported as 0.
-                            errorstats.MinError = 0 : errorstats.MaxError = 0
+                            ' Both extremes start from the first difference.
+                            If cnt > 0 Then errorstats.MinError = vals(1, 0) - vals(0, 0) : errorstats.MaxError = errorstats.MinError
                             For i As Integer = 0 To cnt - 1
                                 ' The difference is the second dataset minus the first.
                                 errorstats.MinError = Math.Min(errorstats.MinError, vals(1, i) - vals(0, i))

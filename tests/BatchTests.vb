@@ -55,30 +55,9 @@ Public Class BatchTests
         Finish(main)
     End Sub
 
-    <Fact>
-    Public Sub CommandLineBatchRunsAndCloses()
-        Dim csv As String = TempName(".csv")
-        Dim batch As String = WriteBatch($"[General]
-Input={WriteBmd(Segs, Vars, 4)}
-Output={csv}
-FileFormat=3
-Segments=SEG1
-Variables=DO
-Dates={Dates(Seed, Seed.AddHours(3))}
-Operation=EXTRACT
-")
-        Dim exe As String = GetType(frmFenreTia).Assembly.Location
-        Using p As Process = Process.Start(New ProcessStartInfo("mono", $"""{exe}"" ""{batch}""") With {.UseShellExecute = False})
-            Assert.True(p.WaitForExit(60000), "the program did not close after the batch")
-        End Using
-        Assert.Equal({"Date_Time,SEG1-DO"}.Concat(Enumerable.Range(0, 4).Select(Function(t) $"{Seed.AddHours(t):MM/dd/yyyy HH:mm},{Value(t, 0, 0)}")), File.ReadAllLines(csv))
-    End Sub
-
-    <Fact>
-    Public Sub AggregateBatchGroupsSegmentsAndAveragesEachDay()
-        Dim main As frmFenreTia = Start()
-        Dim csv As String = TempName(".csv")
-        FileNames.Enqueue(WriteBatch($"[General]
+    ''' <summary>An AGGREGATE batch that averages SEG1 and SEG2's DO over each of two days.</summary>
+    Private Shared Function AggregateBatch(csv As String) As String
+        Return WriteBatch($"[General]
 Input={WriteBmd(Segs, Vars, 48)}
 Output={csv}
 FileFormat=3
@@ -96,10 +75,30 @@ cboDay1=
 cboMonth2=
 cboDay2=
 cboAssignedDateTime=Beginning of aggregation period
-"))
+")
+    End Function
+
+    ''' <summary>Hour t holds 100t + 0.5 in SEG1 and 100t + 10.5 in SEG2: their mean over each day.</summary>
+    Private Shared ReadOnly DailyMeans As String() = {"Date_Time,G1-DO", $"{Seed:MM/dd/yyyy HH:mm},1155.5", $"{Seed.AddDays(1):MM/dd/yyyy HH:mm},3555.5"}
+
+    <Fact>
+    Public Sub CommandLineBatchRunsAndCloses()
+        Dim csv As String = TempName(".csv")
+        Dim exe As String = GetType(frmFenreTia).Assembly.Location
+        Using p As Process = Process.Start(New ProcessStartInfo("mono", $"""{exe}"" ""{AggregateBatch(csv)}""") With {.UseShellExecute = False})
+            Assert.True(p.WaitForExit(60000), "the program did not close after the batch")
+            Assert.Equal(0, p.ExitCode)
+        End Using
+        Assert.Equal(DailyMeans, File.ReadAllLines(csv))
+    End Sub
+
+    <Fact>
+    Public Sub AggregateBatchGroupsSegmentsAndAveragesEachDay()
+        Dim main As frmFenreTia = Start()
+        Dim csv As String = TempName(".csv")
+        FileNames.Enqueue(AggregateBatch(csv))
         main.mnuFileRunBatch.PerformClick()
-        ' Hour t holds 100t + 0.5 in SEG1 and 100t + 10.5 in SEG2: their mean over each day.
-        Assert.Equal({"Date_Time,G1-DO", $"{Seed:MM/dd/yyyy HH:mm},1155.5", $"{Seed.AddDays(1):MM/dd/yyyy HH:mm},3555.5"}, File.ReadAllLines(csv))
+        Assert.Equal(DailyMeans, File.ReadAllLines(csv))
         Assert.Single(main.cboDta.Items)
         Finish(main)
     End Sub
@@ -113,7 +112,7 @@ cboAssignedDateTime=Beginning of aggregation period
         Pump()
         Dim name As String = "Test " & Guid.NewGuid.ToString("N")
         frm.dgSegments(1, 0).Value = "UPPER" : frm.dgSegments(1, 1).Value = "UPPER" : frm.dgSegments(1, 2).Value = ""
-        frm.dgVariables(1, 1).Value = "Median"
+        frm.dgVariables(1, 0).Value = "Sum" : frm.dgVariables(1, 1).Value = "Median"
         frm.cboAggregation.Text = "Weeks"
         Answer = Function(dlg)
                      If dlg.GetType Is GetType(Form) Then       ' the InputBox asking for the name
@@ -130,7 +129,9 @@ cboAssignedDateTime=Beginning of aggregation period
         Assert.Equal("SEG3", frm.dgSegments(1, 2).Value)
         frm.btnLoad.PerformClick()
         Assert.Equal({"UPPER", "UPPER", ""}, Enumerable.Range(0, 3).Select(Function(r) CStr(TestNull(frm.dgSegments(1, r).Value, ""))))
-        Assert.Equal("Median", frm.dgVariables(1, 1).Value)
+        ' The current cell is edited as soon as it is entered; ending that edit keeps the loaded value.
+        frm.dgVariables.EndEdit()
+        Assert.Equal({"Sum", "Median"}, {frm.dgVariables(1, 0).Value, frm.dgVariables(1, 1).Value})
         Assert.Equal("Weeks", frm.cboAggregation.Text)
         frm.Close()
         Finish(main)

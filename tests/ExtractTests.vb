@@ -76,6 +76,7 @@ Public Class ExtractTests
             Assert.Equal({"SEG1", "SEG3"}, .SegmentNames)
             Assert.Equal(3, .NumTimes)
             Assert.Equal(Value(3, 0, 1), .Conc(0, 0, 2))
+            Assert.Equal({Value(1, 0, 1), Value(3, 2, 1)}, {.VarMin(0), .VarMax(0)})
         End With
         Finish(main)
     End Sub
@@ -108,8 +109,9 @@ Public Class ExtractTests
         Finish(main)
     End Sub
 
-    ''' <summary>Opens two files of the same shape whose second differs by 1 in SEG2-DO from hour 2 on.</summary>
-    Private Shared Function OpenPair(main As frmFenreTia, bmd2 As Boolean) As String()
+    ''' <summary>Opens two files of the same shape whose second differs by 1 in SEG2-DO from hour 2 on
+    ''' (reversed: opened second first).</summary>
+    Private Shared Function OpenPair(main As frmFenreTia, bmd2 As Boolean, Optional reversed As Boolean = False) As String()
         Dim first As String = If(bmd2, WriteBmd2(Segs, Vars, 4), WriteBmd(Segs, Vars, 4))
         Dim second As String = TempName(If(bmd2, ".bmd2", ".bmd"))
         Dim src As New clsDataSource(first)
@@ -140,7 +142,7 @@ Public Class ExtractTests
             w.Close()
         End If
         src.Close()
-        main.OpenDta({first, second})
+        main.OpenDta(If(reversed, {second, first}, {first, second}))
         Return {first, second}
     End Function
 
@@ -162,6 +164,23 @@ Public Class ExtractTests
     End Sub
 
     <Fact>
+    Public Sub ExtractDifferencesOfFilesThatStartApartKeepsTheFirstFilesTimes()
+        Dim main As frmFenreTia = Start()
+        ' The second file, the current one, starts at hour 2 and holds there what the first holds at hour 0.
+        main.OpenDta({WriteBmd(Segs, Vars, 6), WriteBmd(Segs, Vars, 4, Seed.AddHours(2))})
+        main.SelectAll()
+        Dim output As String = TempName(".bmd2")
+        FileNames.Enqueue("2|" & output)
+        main.mnuExtractDifferences.PerformClick()
+        Assert.Equal(output, main.cboDta.Text)
+        With main.dta
+            Assert.Equal(Enumerable.Range(2, 4).Select(Function(h) Seed.AddHours(h)), Enumerable.Range(0, 4).Select(Function(t) .Time(t)))
+            Assert.Equal({200, 200, 200, 200}, .Conc(1, 2))
+        End With
+        Finish(main)
+    End Sub
+
+    <Fact>
     Public Sub ExtractDifferencesNeedsTwoFiles()
         Dim main As frmFenreTia = Start()
         main.OpenDta(WriteBmd(Segs, Vars, 4))
@@ -173,7 +192,7 @@ Public Class ExtractTests
     <Fact>
     Public Sub DifferencesDatasetShowsSecondMinusFirstAndMaximum()
         Dim main As frmFenreTia = Start()
-        OpenPair(main, False)
+        OpenPair(main, False, True)
         Assert.True(main.mnuViewDifferences.Enabled)
         main.mnuViewDifferences.PerformClick()
         Assert.Equal("(Difference between two BMD files)", main.cboDta.Text)
@@ -181,10 +200,11 @@ Public Class ExtractTests
         Do Until main.tvInfo.Nodes.Cast(Of TreeNode).Any(Function(n) n.Text.StartsWith("Max. Difference")) OrElse Now > deadline
             Pump()
         Loop
-        Assert.Contains("Max. Difference:: 1.000 (DO at SEG2)", main.tvInfo.Nodes.Cast(Of TreeNode).Select(Function(n) n.Text))
+        ' Every difference is a drop or none; the largest drop is the maximum.
+        Assert.Contains("Max. Difference:: -1.000 (DO at SEG2)", main.tvInfo.Nodes.Cast(Of TreeNode).Select(Function(n) n.Text))
         main.lstSegments.ClearSelected() : main.lstSegments.SelectedIndex = 1
         main.TabControl1.SelectedIndex = 1
-        Assert.Equal({0.0, 0.0, 1.0, 1.0}, main.chtBMD.Series.Single.Points.Select(Function(p) p.YValues(0)))
+        Assert.Equal({0.0, 0.0, -1.0, -1.0}, main.chtBMD.Series.Single.Points.Select(Function(p) p.YValues(0)))
         Assert.False(main.mnuViewDifferences.Enabled)
         Finish(main)
     End Sub

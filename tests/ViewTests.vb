@@ -4,11 +4,14 @@ Imports Xunit
 ''' <summary>Summary Report, Options, filters, Select All, Close and Exit, Help and the error window.</summary>
 Public Class ViewTests
 
-    ''' <summary>Opens the Summary Report from the View menu and returns the report it computes.</summary>
-    Private Shared Function Report(main As frmFenreTia, station As String, parameter As String) As String
+    ''' <summary>Opens the Summary Report from the View menu and returns the report it computes,
+    ''' weighted by the flow variable when one is given.</summary>
+    Private Shared Function Report(main As frmFenreTia, station As String, parameter As String, Optional flow As String = Nothing) As String
         Dim html As String = Nothing
         Answer = Function(frm)
-                     html = CType(frm, frmSummaryRpt).CreateReport(station, parameter)
+                     Dim rpt As frmSummaryRpt = CType(frm, frmSummaryRpt)
+                     If flow IsNot Nothing Then rpt.chkFlowWeighted.Checked = True : rpt.cboFlow.Text = flow
+                     html = rpt.CreateReport(station, parameter)
                      Return DialogResult.Cancel
                  End Function
         main.mnuViewSummary.PerformClick()
@@ -19,13 +22,15 @@ Public Class ViewTests
     Public Sub SummaryReportGivesStatisticsOfTheDateRange()
         Dim main As frmFenreTia = Start()
         main.OpenDta(WriteBmd(Segs, Vars, 5))
-        Dim html As String = Report(main, "SEG2", "DO")
-        ' The step at the ending date is left out: hours 0 to 3 hold 10.5, 110.5, 210.5 and 310.5.
+        main.dtStarting.Value = Seed.AddHours(1)
+        Dim html As String = Report(main, "SEG2", "DO", "TEMP")
+        ' Both dates are in the range: hours 1 to 4 hold 110.5 to 410.5, weighted by 111.5 to 411.5.
         Assert.Contains("Station: SEG2; Parameter: DO", html)
         Assert.Contains(">Count:</td><td align=""center"">4<", html)
-        Assert.Contains(">Mean:</td><td align=""center"">160.500<", html)
-        Assert.Contains(">Median:</td><td align=""center"">160.500<", html)
-        Assert.Contains(">Max:</td><td align=""center"">310.500<", html)
+        Assert.Contains(">Mean:</td><td align=""center"">260.500<", html)
+        Assert.Contains(">Median:</td><td align=""center"">260.500<", html)
+        Assert.Contains(">Max:</td><td align=""center"">410.500<", html)
+        Assert.Contains(">Wtd Mean:</td><td align=""center"">308.301<", html)
         Finish(main)
     End Sub
 
@@ -35,7 +40,7 @@ Public Class ViewTests
         main.OpenDta(WriteBmd(Segs, Vars, 5))
         Dim html As String = Report(main, "(All Segments)", "TEMP")
         For s As Integer = 0 To 2
-            Assert.Contains($"<tr><td align=""center"">SEG{s + 1}</td><td align=""center"">{150.5 + 10 * s + 1:N3}</td>", html)
+            Assert.Contains($"<tr><td align=""center"">SEG{s + 1}</td><td align=""center"">{200.5 + 10 * s + 1:N3}</td>", html)
         Next
         Finish(main)
     End Sub
@@ -44,15 +49,15 @@ Public Class ViewTests
     Public Sub SummaryReportComparesTheTwoFilesOfTheDifferences()
         Dim main As frmFenreTia = Start()
         Dim first As String = WriteBmd(Segs, Vars, 4)
-        Dim second As String = TempName(".bmd")
-        File.Copy(first, second)
+        ' DO in the second file holds TEMP's values, so every difference is +1.
+        Dim second As String = WriteBmd(Segs, {"TEMP", "DO"}, 4)
         main.OpenDta({first, second})
         main.mnuViewDifferences.PerformClick()
         Dim html As String = Report(main, "SEG1", "DO")
         Assert.Contains(Path.GetFileName(second), html)
-        Assert.Contains(">Mean:</td><td align=""center"">100.500</td><td align=""center"">100.500<", html)
+        Assert.Contains(">Mean:</td><td align=""center"">150.500</td><td align=""center"">151.500<", html)
         Assert.Contains(">Coef Det (R^2):</td><td align=""center"" colspan=""2"">1.00<", html)
-        Assert.Contains(">RMS Error:</td><td align=""center"" colspan=""2"">0.000<", html)
+        Assert.Contains(">Minimum Difference:</td><td align=""center"" colspan=""2"">1.000<", html)
         Finish(main)
     End Sub
 

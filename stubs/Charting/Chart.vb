@@ -143,14 +143,13 @@ Namespace System.Windows.Forms.DataVisualization.Charting
                 g.FillRectangle(back, plot)
                 g.DrawRectangle(border, plot)
             End Using
-            Using titleFont As Font = If(area.AxisX.TitleFont, New Font(Font, FontStyle.Regular))
-                TextRenderer.DrawText(g, area.AxisX.Title, titleFont, New Rectangle(plot.Left, plot.Bottom + 25, plot.Width, 25), ForeColor)
-            End Using
-            Using titleFont As Font = If(area.AxisY.TitleFont, New Font(Font, FontStyle.Regular)), sf As New StringFormat With {.Alignment = StringAlignment.Center}
+            ' Title fonts handed in by the program stay the program's; without one the control's own Font is used.
+            TextRenderer.DrawText(g, area.AxisX.Title, If(area.AxisX.TitleFont, Font), New Rectangle(plot.Left, plot.Bottom + 25, plot.Width, 25), ForeColor)
+            Using sf As New StringFormat With {.Alignment = StringAlignment.Center}
                 Dim state = g.Save()
                 g.TranslateTransform(5, plot.Top + plot.Height / 2.0F)
                 g.RotateTransform(-90)
-                g.DrawString(area.AxisY.Title, titleFont, Brushes.Black, 0, 0, sf)
+                g.DrawString(area.AxisY.Title, If(area.AxisY.TitleFont, Font), Brushes.Black, 0, 0, sf)
                 g.Restore(state)
             End Using
             Dim points = Series.Where(Function(s) s.ChartArea = "" OrElse s.ChartArea = area.Name).SelectMany(Function(s) s.Points).ToList
