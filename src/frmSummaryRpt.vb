@@ -312,7 +312,7 @@ Public Class frmSummaryRpt
                                 Next
                             Next
                             ' Both extremes start from the first difference.
-                            If cnt > 0 Then errorstats.MinError = vals(1, 0) - vals(0, 0) : errorstats.MaxError = errorstats.MinError
+                            errorstats.MinError = vals(1, 0) - vals(0, 0) : errorstats.MaxError = errorstats.MinError
                             For i As Integer = 0 To cnt - 1
                                 ' The difference is the second dataset minus the first.
                                 errorstats.MinError = Math.Min(errorstats.MinError, vals(1, i) - vals(0, i))
