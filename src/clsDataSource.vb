@@ -584,7 +584,15 @@ Public Class clsDataSource
                 Next
                 Return (v)
             Case enumDataType.HYD
-                Return (Nothing)
+                ' Each NthSegmentInfo call gives one constant for every segment at time t.
+                Dim v(HYD.NumSegments - 1, HYD.NumSegmentConsts - 1) As Single
+                For vv As Integer = 0 To HYD.NumSegmentConsts - 1
+                    Dim d() As Single = HYD.NthSegmentInfo(t, vv)
+                    For s As Integer = 0 To HYD.NumSegments - 1
+                        v(s, vv) = d(s)
+                    Next
+                Next
+                Return (v)
             Case Else
                 Return (Nothing)
         End Select

@@ -135,6 +135,9 @@ Partial Public Class frmFenreTia
                 sw.Start()
                 Dim lastElapsed As Single = 0.0
 
+                ' Variables picked one by one leave out Branch_Num and River Mile, which become
+                ' segment metadata below, so the file holds only the others.
+                If numVariables <> dta.NumVars Then numVariables = lstVariables.SelectedItems.Cast(Of String).Count(Function(n) n.ToUpper <> "BRANCH_NUM" And n.ToUpper <> "RIVER MILE")
                 ' bmd2 is a form field rather than a local, and is cleared after closing.
                 bmd2 = New clsBMD2(TempFile, numSegments, numVariables, numTimes, dta.SeedDate, Options.BMD2_Optimization)
                 AddHandler bmd2.Progress, AddressOf ProgressHandler

@@ -56,9 +56,9 @@ Public Class BatchTests
     End Sub
 
     ''' <summary>An AGGREGATE batch that averages SEG1 and SEG2's DO over each of two days.</summary>
-    Private Shared Function AggregateBatch(csv As String) As String
+    Private Shared Function AggregateBatch(csv As String, Optional input As String = Nothing, Optional groups As String = "SEG1,g1;SEG2,g1;", Optional variables As String = "DO,Arithmetic Mean;") As String
         Return WriteBatch($"[General]
-Input={WriteBmd(Segs, Vars, 48)}
+Input={If(input, WriteBmd(Segs, Vars, 48))}
 Output={csv}
 FileFormat=3
 Segments=
@@ -66,8 +66,8 @@ Variables=
 Dates={Dates(Seed, Seed.AddHours(47))}
 Operation=AGGREGATE
 [LastBatch]
-dgSegments=SEG1,g1;SEG2,g1;
-dgVariables=DO,Arithmetic Mean;
+dgSegments={groups}
+dgVariables={variables}
 cboWeightingVar=None
 cboAggregation=Days
 cboMonth1=
@@ -100,6 +100,17 @@ cboAssignedDateTime=Beginning of aggregation period
         main.mnuFileRunBatch.PerformClick()
         Assert.Equal(DailyMeans, File.ReadAllLines(csv))
         Assert.Single(main.cboDta.Items)
+        Finish(main)
+    End Sub
+
+    <Fact>
+    Public Sub AggregateBatchReadsHydConstants()
+        Dim main As frmFenreTia = Start()
+        Dim csv As String = TempName(".csv")
+        FileNames.Enqueue(AggregateBatch(csv, WriteHyd({"HSEG1", "HSEG2", "HSEG3"}, {0, 1, 2}, 48), "HSEG1,g1;HSEG3,g1;", "Volume,Arithmetic Mean;Velocity,Sum;"))
+        main.mnuFileRunBatch.PerformClick()
+        ' HSEG1 and HSEG3 average to 100t + 10 + v + 0.5; Velocity (v = 2) is summed over each day's 24 hours.
+        Assert.Equal({"Date_Time,G1-Volume,G1-Velocity", $"{Seed:MM/dd/yyyy HH:mm},1160.5,27900", $"{Seed.AddDays(1):MM/dd/yyyy HH:mm},3560.5,85500"}, File.ReadAllLines(csv))
         Finish(main)
     End Sub
 

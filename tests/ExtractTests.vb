@@ -67,6 +67,22 @@ Public Class ExtractTests
     End Sub
 
     <Fact>
+    Public Sub ExtractSelectedToBmd2MovesBranchToSegmentMetadata()
+        Dim main As frmFenreTia = Start()
+        main.OpenDta(WriteBmd2({"SEG1", "SEG2"}, {"DO", "Branch_Num", "River Mile", "TEMP"}, 3))
+        main.lstVariables.ClearSelected()
+        For Each v As Integer In {0, 1, 3} : main.lstVariables.SetSelected(v, True) : Next
+        main.lstSegments.SetSelected(1, True)
+        main.ExtractSelected(TempName(".bmd2"), frmFenreTia.enumFileFormat.BMD2)
+        With main.dta
+            Assert.Equal({"DO", "TEMP"}, .VarNames)
+            Assert.Equal({Value(0, 1, 3), Value(1, 1, 3), Value(2, 1, 3)}, .Conc(1, 1))
+            Assert.Contains($"BRANCH : {Value(0, 1, 1)}", .SegmentMetadata(1))
+        End With
+        Finish(main)
+    End Sub
+
+    <Fact>
     Public Sub ExtractSelectedToBmdOpensTheNewFile()
         Dim main As frmFenreTia = Start()
         main.OpenDta(WriteBmd(Segs, Vars, 5))
