@@ -21,7 +21,9 @@ Friend Class InterpTimeSeries
             ' before the lookup date. For example, a search result of -3 becomes 2, then 1, so
             ' the date falls between Keys(1) and Keys(2).
             dti = (dti Xor -1) - 1
-            If Count = 1 Then
+            If Count = 0 Then
+                Return Single.NaN
+            ElseIf Count = 1 Then
                 Return Values(0)
             ElseIf (dti = -1) Then
                 Return Values(0)
@@ -55,9 +57,9 @@ Friend Class InterpTimeSeries
             Case enumAggregate.Week
                 endDt = curDt.AddDays(7)
             Case enumAggregate.Month
-                endDt = New DateTime(curDt.Year + IIf(curDt.Month = 12, 1, 0), IIf(curDt.Month = 12, 1, CInt(curDt.Month + 1)), curDt.Day)
+                endDt = curDt.AddMonths(1)
             Case enumAggregate.CalendarYear, enumAggregate.WaterYear, enumAggregate.ClimaticYear
-                endDt = New DateTime(curDt.Year + 1, curDt.Month, curDt.Day)
+                endDt = curDt.AddYears(1)
             Case enumAggregate.Growing
                 curDt = New DateTime(curDt.Year, Month1, Day1)
                 endDt = New DateTime(curDt.Year, Month2, Day2)

@@ -141,6 +141,8 @@ Public Class clsBMD : Implements IDisposable
                 ' offsets equal byte counts.
                 _BR = New BinaryReader(_File, System.Text.Encoding.ASCII)
                 _BW = New BinaryWriter(_File, System.Text.Encoding.ASCII)
+                ' Values read back while creating come from this read-write stream.
+                IsFileOpen = True
 
             Else
                 _InRam = InRam
@@ -518,9 +520,10 @@ Public Class clsBMD : Implements IDisposable
             .Producer = vbTab
             .Version = 2
 
-            If _Times IsNot Nothing Then
+            ' _Times may hold unused slots past the last time set.
+            If _Times IsNot Nothing AndAlso .NumTimes > 0 Then
                 .StartTime = _Times(0)
-                .EndTime = _Times(_Times.Length - 1)
+                .EndTime = _Times(.NumTimes - 1)
             End If
 
             _BW.Seek(0, SeekOrigin.Begin)
@@ -690,12 +693,15 @@ Public Class clsBMD : Implements IDisposable
         If Not _InRam Then Exit Sub
 
         ResetMinMax()
+        ' The statistics are shared by every time step, so one step updates them at a time.
         Parallel.For(0, _Header.NumTimes, Sub(t)
-                                              For j As Integer = 0 To _Header.NumSegments - 1
-                                                  For k As Integer = 0 To _Header.NumVars - 1
-                                                      RecalcMinMax(k, j, _Conc(t, j, k))
+                                              SyncLock _MinOverVars
+                                                  For j As Integer = 0 To _Header.NumSegments - 1
+                                                      For k As Integer = 0 To _Header.NumVars - 1
+                                                          RecalcMinMax(k, j, _Conc(t, j, k))
+                                                      Next
                                                   Next
-                                              Next
+                                              End SyncLock
                                           End Sub)
     End Sub
 

@@ -86,6 +86,7 @@ Public Class clsDataSource
                         BMD2 = New clsBMD2(Me.FileName, True)
                         BMD2.Close()
                         BMD2 = New clsBMD2(FileName, False)
+                        AddHandler BMD2.Progress, AddressOf ProgressHandler
                         Debug.Print("Elapsed optimize: " & sw.Elapsed.TotalSeconds)
                     End If
                 End If

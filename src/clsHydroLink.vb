@@ -345,6 +345,7 @@ Public Class clsHydroLink
         If lErrCode <> 0 Then 'If the open failed throw an exception
             Throw (New HydroLinkException())
         End If
+        _hlclose(lHandle, lErrCode)
     End Sub
 
     Public Sub New(filename As String, mode As enumOpenMode)
@@ -836,6 +837,7 @@ Public Class clsHydroLink
                 If errcode <> 0 Then Throw (New HydroLinkException())
             Else
                 _hlgetnthmoment(handle, CurrentMomentIndex, month, day, year, hour, minute, second, elapsed_days, description, errcode)
+                If errcode <> 0 Then Throw (New HydroLinkException())
             End If
             ' New Date throws ArgumentOutOfRangeException when a part is out of range, for example
             ' month 0 or year 0.

@@ -324,9 +324,11 @@ Public Class frmCalcAggregate
                     ' enum.
                     Dim fn As String = System.IO.Path.ChangeExtension(.FileName, Choose(.FilterIndex, "bmd", "bmd2", "txt", "csv", "txt", "txt"))
 
-                    ExtractData(fn, .FilterIndex - 1)
-                    FileName = fn
-                    Me.DialogResult = Windows.Forms.DialogResult.OK
+                    ' The file name and OK are given only when the file was written.
+                    If ExtractData(fn, .FilterIndex - 1) Then
+                        FileName = fn
+                        Me.DialogResult = Windows.Forms.DialogResult.OK
+                    End If
                     Me.Close()
                 End If
                 .Dispose()
@@ -344,9 +346,9 @@ Public Class frmCalcAggregate
     ''' <summary>
     ''' Only the rows currently shown in the grids take part in the extraction. Aggregation names
     ''' are trimmed and upper-cased, so grouping ignores case and surrounding spaces. Segments with
-    ''' a blank name are skipped.
+    ''' a blank name are skipped. Returns False when nothing was written or the run was cancelled.
     ''' </summary>
-    Friend Sub ExtractData(ByVal fn As String, FileFormat As frmFenreTia.enumFileFormat)
+    Friend Function ExtractData(ByVal fn As String, FileFormat As frmFenreTia.enumFileFormat) As Boolean
         Dim segments As New Dictionary(Of String, List(Of String))
         For n As Integer = 0 To dgSegments.RowCount - 1
             Dim AggName As String = CStr(TestNull(dgSegments.Item(1, n).Value, "")).Trim.ToUpper
@@ -357,7 +359,7 @@ Public Class frmCalcAggregate
         Next
         If segments.Count = 0 Then
             WarningMsg("You must enter one or more Aggregation Names to identify how segments will be grouped.")
-            Exit Sub
+            Return False
         End If
 
         Dim variables As New Dictionary(Of String, enumOperation)
@@ -379,7 +381,7 @@ Public Class frmCalcAggregate
         Next
         If variables.Count = 0 Then
             WarningMsg("You must select a Temporal Aggregation Operation other than None for at least one variable.")
-            Exit Sub
+            Return False
         End If
 
         Me.Hide()
@@ -410,7 +412,7 @@ Public Class frmCalcAggregate
                 WriteProgress(FenreTiaForm, pctval, 100, "Segment: {0}; Variable: {1}", segments.Keys(i), variables.Keys(c))
                 If IsCancelled = True Then
                     If bmd IsNot Nothing Then bmd.Close()
-                    Exit Sub
+                    Return False
                 End If
 
                 Dim vari As Integer = dta.VarIndex(variables.Keys(c))
@@ -459,7 +461,6 @@ Public Class frmCalcAggregate
                         Dim SumConc As Single
                         If aggtype = enumAggregate.None Then
                             SumConc = agg.Item(TimeBlock)
-                            If TimeBlock = agg.Keys.Last Then Exit Do Else TimeBlock = agg.Keys(agg.IndexOfKey(TimeBlock) + 1)
                         Else
                             SumConc = agg.Aggregate(TimeBlock, CType(variables.Values(c), InterpTimeSeries.enumOperation), CType(aggtype, InterpTimeSeries.enumAggregate), cboMonth1.SelectedIndex + 1, cboDay1.SelectedIndex + 1, cboMonth2.SelectedIndex + 1, cboDay2.SelectedIndex + 1)
                         End If
@@ -495,6 +496,8 @@ Public Class frmCalcAggregate
                             Case enumAggregate.Growing : assigndate = Choose(cboAssignedDateTime.SelectedIndex + 1, New DateTime(TimeBlock.Year - 1, cboMonth1.SelectedIndex + 1, cboDay1.SelectedIndex + 1), New DateTime(TimeBlock.Year - 1, cboMonth1.SelectedIndex + 1, cboDay1.SelectedIndex + 1), TimeBlock)
                         End Select
                         NewClass.Add(assigndate, SumConc)
+                        ' With no aggregation each sample keeps its own time, and the loop ends after the last.
+                        If aggtype = enumAggregate.None Then If TimeBlock = agg.Keys.Last Then Exit Do Else TimeBlock = agg.Keys(agg.IndexOfKey(TimeBlock) + 1)
                         ' The block that passes the last sample is still added before this check,
                         ' so a final partial period is kept.
                         If TimeBlock > agg.Keys.Last Then Exit Do
@@ -542,14 +545,15 @@ Public Class frmCalcAggregate
                 My.Computer.FileSystem.DeleteFile(bmdfn)
             End With
         End If
-    End Sub
+        Return True
+    End Function
 
     ''' <summary>
-    ''' Column 0 is read-only, so in practice this upper-cases the aggregation names. CStr turns an
-    ''' empty cell into "".
+    ''' Column 0 is read-only, so in practice this upper-cases the aggregation names. An empty
+    ''' cell, or one a loaded setting left DBNull, becomes "".
     ''' </summary>
     Private Sub dgSegments_CellEndEdit(sender As Object, e As System.Windows.Forms.DataGridViewCellEventArgs) Handles dgSegments.CellEndEdit
-        dgSegments.Item(e.ColumnIndex, e.RowIndex).Value = CStr(dgSegments.Item(e.ColumnIndex, e.RowIndex).Value).ToUpper
+        dgSegments.Item(e.ColumnIndex, e.RowIndex).Value = CStr(TestNull(dgSegments.Item(e.ColumnIndex, e.RowIndex).Value, "")).ToUpper
     End Sub
 
     Private Sub txt_Enter(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtSegments.Enter, txtVariables.Enter

@@ -9,10 +9,13 @@ Friend Class frmError
         InitializeComponent()
 
         With lblErrorText
-            If ex Is Nothing Then
+            ' The caller's text comes first; the full exception is in the description box below.
+            If ErrorText <> "" Then
+                .Text = ErrorText
+            ElseIf ex Is Nothing Then
                 .Text = "There was an error.  An entry has been made in the error log."
             Else
-                .Text = ex.ToString
+                .Text = ex.Message
             End If
         End With
         If ex IsNot Nothing Then txtErrorDescription.Text = ex.ToString

@@ -97,8 +97,8 @@ Partial Public Class frmFenreTia
                     ' count.
                     Dim StartIndex(lstDta.Count - 1) As Integer
                     Dim NumIndices(lstDta.Count - 1) As Integer
-                    ' A file is copied from the index of its row's start date up to the index, in
-                    ' the same file, of the next row's start date. The last file is copied to its
+                    ' A file is copied from the index of its row's start date up to the last time, in
+                    ' the same file, before the next row's start date. The last file is copied to its
                     ' final time. For example, start 0 and stop 23 adds 24 records to intCumTimes.
                     For j = 0 To lst.Count - 1
                         Dim i = lst.ElementAt(j).Value
@@ -106,6 +106,8 @@ Partial Public Class frmFenreTia
                         Dim intStop As Integer = CInt(lstDta(i).NumTimes - 1)
                         If j < lst.Count - 1 Then
                             intStop = CInt(lstDta(i).TimeIndex(CDate(dlg.dgMerge(1, j + 1).Value)))
+                            ' The next row's start date is copied from the next file only.
+                            If lstDta(i).Time(intStop) >= CDate(dlg.dgMerge(1, j + 1).Value) Then intStop -= 1
                         End If
                         StartIndex(i) = intStart
                         NumIndices(i) = intStop
@@ -161,8 +163,8 @@ Partial Public Class frmFenreTia
                             Dim ii As Integer = 0
                             Dim intStart As Integer = StartIndex(i)
                             Dim intStop As Integer = NumIndices(i)
-                            ' The flag is reset for each file, so a cancel only stops the rest of
-                            ' the current file's time steps.
+                            ' The flag is reset for each file; a cancel stops the rest of the
+                            ' current file's time steps and the files after it.
                             IsCancelled = False
                             ' All of this file's times are queued before its data is read. They
                             ' are written to the output only after every file is done.
@@ -201,7 +203,10 @@ Partial Public Class frmFenreTia
                                     ii = intPct
                                 End If
                             Next
+                            If IsCancelled Then Exit For
                         Next
+                        ' After a cancel, only the times of the records written are kept.
+                        lstTimes.RemoveRange(intTime, lstTimes.Count - intTime)
                         ' Times are assigned after all records are written and before the file is
                         ' closed.
                         .Times = lstTimes.ToArray
@@ -568,6 +573,7 @@ Partial Public Class frmFenreTia
                     ' not opened. Files already added in this call stay open.
                     If .NumTimes = 0 Then
                         WarningMsg("This file contains no data and will not be loaded.")
+                        .Close()
                         lstDta.Remove(lstDta.Last)
                         Exit Sub
                     End If

@@ -393,10 +393,10 @@ Partial Public Class frmFenreTia
                     Next
                 End If
             End With
-            tvInfo.EndUpdate()
         Catch ex As Exception
             Call ErrorMsg("", ex)
         Finally
+            tvInfo.EndUpdate()
             Cursor = Cursors.Default
             Application.DoEvents()
         End Try
@@ -435,8 +435,8 @@ Partial Public Class frmFenreTia
         frm.pgFenreTia.SelectedObject = objOptions
         If frm.ShowDialog() = Windows.Forms.DialogResult.OK Then
             Options = objOptions.Clone()
-            frm.Dispose()
         End If
+        frm.Dispose()
         ' Cloning pushed the defaults into the libraries, so the kept settings are pushed again.
         Options.SetProperties()
         frm = Nothing

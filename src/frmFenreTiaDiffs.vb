@@ -47,8 +47,7 @@ Partial Public Class frmFenreTia
                         ConcVal = Single.MinValue
                     Else
                         With lstDta(1)
-                            ' The grid shows second file minus first. The export below writes
-                            ' first minus second.
+                            ' The grid, like the export below, shows second file minus first.
                             ConcVal = .Conc(.VarIndex(SelectedVar), .SegmentIndex(SelectedSeg), e.RowIndex + Jstart) - dta.Conc(dta.VarIndex(SelectedVar), dta.SegmentIndex(SelectedSeg), e.RowIndex + Jstart)
                         End With
                     End If
@@ -137,15 +136,16 @@ Partial Public Class frmFenreTia
                     Next
                     Dim Jstart As Integer = lstDta(1).TimeIndex(StartDate)
                     ' A start time missing from the second file ends the export. The output file
-                    ' has already been created at this point.
-                    If Jstart = -1 Then WarningMsg("Starting time could not be found in the second BMD file.") : Exit Sub
+                    ' has already been created at this point, and is closed.
+                    If Jstart = -1 Then WarningMsg("Starting time could not be found in the second BMD file.") : .Close() : Exit Sub
                     Dim LastJPercent As Integer = 0
                     IsCancelled = False
                     ' The BMD frame is indexed (segment, variable). The BMD2 frame below is
                     ' (variable, segment).
                     Dim ConcOut(NumSegs - 1, NumVars - 1) As Single
                     For J0 As Integer = StartingIndex To EndingIndex
-                        If IsCancelled Then Exit For
+                        ' Cancelling closes the file and skips opening it, as for BMD2 below.
+                        If IsCancelled Then .Close() : Exit Sub
                         ' The second argument is True only for the first step of the span.
                         Dim Conc1 = lstDta(0).Conc(J0, J0 = StartingIndex)
                         For SegCounter As Integer = 0 To Segs.Count - 1
@@ -154,16 +154,17 @@ Partial Public Class frmFenreTia
                             Next
                         Next
                         ' J is the matching step in the second file. The times must be exactly
-                        ' equal, or the export aborts.
+                        ' equal, or the export aborts and the file is closed.
                         Dim J As Integer = Jstart + J0 - StartingIndex
                         If lstDta(1).Time(J) <> lstDta(0).Time(J0) Then
                             WarningMsg("The times in the second BMD file are not the same as in the first.")
+                            .Close()
                             Exit Sub
                         End If
                         Dim Conc2 = lstDta(1).Conc(J, J0 = StartingIndex)
                         For SegCounter As Integer = 0 To Segs.Count - 1
                             For VarCounter = 0 To Vars.Count - 1
-                                ConcOut(SegCounter, VarCounter) -= Conc2(Segs(SegCounter), Vars(VarCounter))
+                                ConcOut(SegCounter, VarCounter) = Conc2(Segs(SegCounter), Vars(VarCounter)) - ConcOut(SegCounter, VarCounter)
                             Next
                         Next
                         .Conc(J0 - StartingIndex, False) = ConcOut
@@ -193,6 +194,9 @@ Partial Public Class frmFenreTia
             ElseIf FileName.ToUpper().EndsWith(".BMD2") Then
                 Dim StartingIndex As Integer = lstDta(0).TimeIndex(StartDate)
                 Dim EndingIndex As Integer = lstDta(0).TimeIndex(EndDate)
+                ' Variables picked one by one leave out Branch_Num and River Mile, which become
+                ' segment metadata below, so the file holds only the others.
+                If NumVars <> lstDta(0).NumVars Then NumVars = lstVariables.SelectedItems.Cast(Of String).Count(Function(n) n.ToUpper <> "BRANCH_NUM" And n.ToUpper <> "RIVER MILE")
                 bmd2 = New clsBMD2(FileName, NumSegs, NumVars, EndingIndex - StartingIndex + 1, lstDta(0).SeedDate, Options.BMD2_Optimization)
                 ' The BMD2 writer reports its own progress through this handler.
                 AddHandler bmd2.Progress, AddressOf ProgressHandler
@@ -217,7 +221,7 @@ Partial Public Class frmFenreTia
                         For I As Integer = 0 To lstVariables.SelectedIndices.Count - 1
                             Dim VariableNumber As String = dta.VarIndex(lstVariables.SelectedItems(I))
                             ' Branch_Num and River Mile are not written as variables. They become
-                            ' segment metadata below, so Vars can hold fewer entries than NumVars.
+                            ' segment metadata below.
                             If lstVariables.SelectedItems(I).ToUpper <> "BRANCH_NUM" And lstVariables.SelectedItems(I).ToUpper <> "RIVER MILE" Then
                                 Vars.Add(VariableNumber)
                             End If
@@ -227,16 +231,16 @@ Partial Public Class frmFenreTia
                         .SegmentName(SegCounter) = lstDta(0).SegmentName(Segs(SegCounter))
                         ' The metadata value is read from the first time step only.
                         If lstDta(0).VarIndex("Branch_Num") <> -1 Then _
-                            .SegmentMetaData(SegCounter, "BRANCH") = lstDta(0).Conc(dta.VarIndex("Branch_Num"), SegCounter, 0)
+                            .SegmentMetaData(SegCounter, "BRANCH") = lstDta(0).Conc(dta.VarIndex("Branch_Num"), Segs(SegCounter), 0)
                         If lstDta(0).VarIndex("River Mile") <> -1 Then _
-                            .SegmentMetaData(SegCounter, "RIVERMILE") = lstDta(0).Conc(dta.VarIndex("River Mile"), SegCounter, 0)
+                            .SegmentMetaData(SegCounter, "RIVERMILE") = lstDta(0).Conc(dta.VarIndex("River Mile"), Segs(SegCounter), 0)
                     Next
                     For VarCounter As Int32 = 0 To Vars.Count - 1
                         .VariableName(VarCounter) = lstDta(0).VarName(Vars(VarCounter))
                         .VariableUnits(VarCounter) = lstDta(0).VarUnits(Vars(VarCounter))
                     Next
                     Dim Jstart As Integer = lstDta(1).TimeIndex(StartDate)
-                    If Jstart = -1 Then WarningMsg("Starting time could not be found in the second BMD file.") : Exit Sub
+                    If Jstart = -1 Then WarningMsg("Starting time could not be found in the second BMD file.") : .Close() : Exit Sub
                     Dim LastJPercent As Integer = 0
                     Dim ConcOut(NumVars - 1, NumSegs - 1) As Single
                     IsCancelled = False
@@ -262,12 +266,13 @@ Partial Public Class frmFenreTia
                         Dim J As Integer = Jstart + J0 - StartingIndex
                         If lstDta(1).Time(J) <> lstDta(0).Time(J0) Then
                             WarningMsg("The times in the second BMD file are not the same as in the first.")
+                            .Close()
                             Exit Sub
                         End If
                         Dim Conc2 = lstDta(1).Conc(J, J0 = StartingIndex)
                         For SegCounter As Integer = 0 To Segs.Count - 1
                             For VarCounter = 0 To Vars.Count - 1
-                                ConcOut(VarCounter, SegCounter) -= Conc2(Segs(SegCounter), Vars(VarCounter))
+                                ConcOut(VarCounter, SegCounter) = Conc2(Segs(SegCounter), Vars(VarCounter)) - ConcOut(VarCounter, SegCounter)
                             Next
                         Next
                         .SetNextFrame(lstDta(0).Time(J0), ConcOut)

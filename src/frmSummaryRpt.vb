@@ -469,7 +469,7 @@ Public Class frmSummaryRpt
 
         Catch ex As Exception
             ErrorMsg("", ex)
-            Return False
+            Return ""
         Finally
             ' Runs on every exit, including the early return when closing, so the progress text
             ' and wait cursor are always cleared.

@@ -424,7 +424,7 @@ Module modCommon
             If CntlVal = "" Then CntlVal = "0"
             Dim n As Integer = CInt(Val(CntlVal))
             With CType(Cntl, ComboBox)
-                If .Items.Count = 0 Then
+                If .Items.Count = 0 AndAlso Items <> "" Then
                     For Each Item As String In Items.Split(";"c)
                         .Items.Add(Item)
                     Next Item
@@ -440,7 +440,7 @@ Module modCommon
             If CntlVal = "" Then CntlVal = "0"
             Dim n As Integer = CInt(Val(CntlVal))
             With CType(Cntl, ListBox)
-                If .Items.Count = 0 Then
+                If .Items.Count = 0 AndAlso Items <> "" Then
                     For Each Item As String In Items.Split(";"c)
                         .Items.Add(Item)
                     Next Item
@@ -456,7 +456,8 @@ Module modCommon
 
     Sub GetControlValues(ByVal RegAppName As String, ByRef Container As Control)
 
-        For i As Integer = 0 To Container.Controls.Count - 1
+        ' Every TabIndex in use is visited, however high and with whatever gaps.
+        For i As Integer = 0 To Container.Controls.Cast(Of Control).Select(Function(c) c.TabIndex).DefaultIfEmpty(-1).Max
 
             For Each Cntl As Control In Container.Controls
                 If Cntl.TabIndex = i Then
@@ -494,7 +495,8 @@ Module modCommon
 
     Sub SaveControlValues(ByVal RegAppName As String, ByRef Container As Control)
 
-        For i As Integer = 0 To Container.Controls.Count - 1
+        ' Every TabIndex in use is visited, however high and with whatever gaps.
+        For i As Integer = 0 To Container.Controls.Cast(Of Control).Select(Function(c) c.TabIndex).DefaultIfEmpty(-1).Max
 
             For Each Cntl As Control In Container.Controls
                 If Cntl.TabIndex = i Then

@@ -9,7 +9,7 @@ Module modNLFit
     'Dimensions for the variables below are : N>=number of parameters, M>=number of X,Y data points.
 
     Friend MaxIterations As Integer = 100 ' (Maximum times to search for solution)
-    Friend SineCurvePeriod As Integer
+    Friend SineCurvePeriod As Double
 
     Friend Function ComputeSineCurve(ByRef Date_Time() As Double, ByVal Value() As Double, ByRef CM As Double, ByRef CA As Double, ByRef CC As Double, ByRef Period As Double, ByRef StdDev As Double, ByRef Description As String) As Boolean
 
@@ -57,10 +57,9 @@ Module modNLFit
             YInitialGuess(3) = Math.PI
             YLowBound(3) = 0
             YUpperBound(3) = Math.PI * 2
-            ' The fit sees the period rounded to an integer through SineCurvePeriod (365.25
-            ' becomes 365), while the residuals below use Period unrounded. USERFUNC reads it, so
-            ' it must be set before NLFIT.
-            SineCurvePeriod = CInt(Period)
+            ' The fit sees the period through SineCurvePeriod, as the residuals below do.
+            ' USERFUNC reads it, so it must be set before NLFIT.
+            SineCurvePeriod = Period
             Call NLFIT(NLFitN, NLFitM, xData, yData, YInitialGuess, YUpperBound, YLowBound, YFitFinal, YFitBest, nlfitIter)
 
             TestStr = "\n\nTry the following approaches to achieve an acceptable curve fit:\n\n\t\b Adjust or delete outlier data points\n\t\b Try a different curve fit (fewer parameters are easier to fit)\n\t\b Adjust your seed, minimum and maximum values.\n\t\b Try to get a good starting 'eye-ball' fit before recalculating."

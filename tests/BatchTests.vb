@@ -115,6 +115,27 @@ cboAssignedDateTime=Beginning of aggregation period
     End Sub
 
     <Fact>
+    Public Sub AggregateDialogWritesEverySampleWithNoAggregationAndNothingWithNoGroup()
+        Dim main As frmFenreTia = Start()
+        main.OpenDta(WriteBmd(Segs, Vars, 4))
+        Dim csv As String = TempName(".csv")
+        For Each groups As String() In {({"", "", ""}), ({"", "g2", ""})}
+            Dim frm As New frmCalcAggregate(main.dta)
+            frm.Show(main)
+            Pump()
+            For r As Integer = 0 To 2 : frm.dgSegments(1, r).Value = groups(r) : Next
+            frm.dgVariables(1, 0).Value = "Arithmetic Mean" : frm.dgVariables(1, 1).Value = "None"
+            frm.cboAggregation.Text = "None"
+            FileNames.Enqueue("4|" & csv)
+            frm.btnCalc.PerformClick()
+            Assert.Equal(If(groups(1) = "", "", csv), frm.FileName)
+        Next
+        Assert.Contains("You must enter one or more Aggregation Names to identify how segments will be grouped.", Messages)
+        Assert.Equal({"Date_Time,G2-DO"}.Concat(Enumerable.Range(0, 4).Select(Function(t) $"{Seed.AddHours(t):MM/dd/yyyy HH:mm},{Value(t, 1, 0)}")), File.ReadAllLines(csv))
+        Finish(main)
+    End Sub
+
+    <Fact>
     Public Sub AggregationSettingsSaveAndLoadByName()
         Dim main As frmFenreTia = Start()
         main.OpenDta(WriteBmd(Segs, Vars, 4))

@@ -79,6 +79,13 @@ Public Class ExtractTests
             Assert.Equal({Value(0, 1, 3), Value(1, 1, 3), Value(2, 1, 3)}, .Conc(1, 1))
             Assert.Contains($"BRANCH : {Value(0, 1, 1)}", .SegmentMetadata(1))
         End With
+        ' One segment and one variable besides Branch_Num.
+        main.cboDta.SelectedIndex = 0
+        main.lstVariables.ClearSelected() : main.lstVariables.SetSelected(0, True) : main.lstVariables.SetSelected(1, True)
+        main.lstSegments.ClearSelected() : main.lstSegments.SetSelected(0, True)
+        main.ExtractSelected(TempName(".bmd2"), frmFenreTia.enumFileFormat.BMD2)
+        Assert.Equal({"DO"}, main.dta.VarNames)
+        Assert.Equal({Value(0, 0, 0), Value(1, 0, 0), Value(2, 0, 0)}, main.dta.Conc(0, 0))
         Finish(main)
     End Sub
 
@@ -122,6 +129,19 @@ Public Class ExtractTests
             Assert.Equal(Value(3, 1, 0), .Conc(0, 1, 3))
             Assert.Equal(Value(0, 1, 0), .Conc(0, 1, 4))
         End With
+        ' A row that starts at a time the file before it holds takes that time from its own file only.
+        main.mnuFileCloseAll.PerformClick()
+        main.OpenDta({WriteBmd(Segs, Vars, 5), WriteBmd(Segs, Vars, 3, Seed.AddHours(3))})
+        main.SelectAll()
+        merged = TempName(".bmd")
+        FileNames.Enqueue(merged)
+        Answer = Function(frm)
+                     CType(frm, frmMerge).dgMerge(1, 1).Value = Seed.AddHours(3)
+                     Return DialogResult.OK
+                 End Function
+        main.mnuExtractMerged.PerformClick()
+        Assert.Equal(6, main.dta.NumTimes)
+        Assert.Equal({Value(2, 1, 0), Value(0, 1, 0)}, {main.dta.Conc(0, 1, 2), main.dta.Conc(0, 1, 3)})
         Finish(main)
     End Sub
 
@@ -163,7 +183,7 @@ Public Class ExtractTests
     End Function
 
     <Fact>
-    Public Sub ExtractDifferencesToBmd2WritesFirstMinusSecond()
+    Public Sub ExtractDifferencesToBmd2WritesSecondMinusFirst()
         Dim main As frmFenreTia = Start()
         OpenPair(main, True)
         main.SelectAll()
@@ -173,7 +193,7 @@ Public Class ExtractTests
         Assert.Equal(output & ".bmd2", main.cboDta.Text)
         With main.dta
             Assert.Equal(4, .NumTimes)
-            Assert.Equal({0, 0, -1, -1}, .Conc(0, 1))
+            Assert.Equal({0, 0, 1, 1}, .Conc(0, 1))
             Assert.Equal({0, 0, 0, 0}, .Conc(1, 1))
         End With
         Finish(main)
@@ -191,8 +211,41 @@ Public Class ExtractTests
         Assert.Equal(output, main.cboDta.Text)
         With main.dta
             Assert.Equal(Enumerable.Range(2, 4).Select(Function(h) Seed.AddHours(h)), Enumerable.Range(0, 4).Select(Function(t) .Time(t)))
-            Assert.Equal({200, 200, 200, 200}, .Conc(1, 2))
+            Assert.Equal({-200, -200, -200, -200}, .Conc(1, 2))
         End With
+        Finish(main)
+    End Sub
+
+    <Fact>
+    Public Sub ExtractDifferencesToBmd2KeepsTheBranchOfTheChosenSegment()
+        Dim main As frmFenreTia = Start()
+        main.OpenDta({WriteBmd2(Segs, {"DO", "Branch_Num", "TEMP"}, 3), WriteBmd2(Segs, {"DO", "Branch_Num", "TEMP"}, 3)})
+        main.lstSegments.ClearSelected() : main.lstSegments.SetSelected(1, True)
+        main.lstVariables.ClearSelected() : main.lstVariables.SetSelected(0, True) : main.lstVariables.SetSelected(1, True)
+        Dim output As String = TempName(".bmd2")
+        FileNames.Enqueue("2|" & output)
+        main.mnuExtractDifferences.PerformClick()
+        Assert.Equal(output, main.cboDta.Text)
+        With main.dta
+            Assert.Equal({"DO"}, .VarNames)
+            Assert.Equal({0, 0, 0}, .Conc(0, 0))
+            Assert.Contains($"BRANCH : {Value(0, 1, 1)}", .SegmentMetadata(0))
+        End With
+        Finish(main)
+    End Sub
+
+    <Fact>
+    Public Sub ExtractDifferencesOfUnequalTimesWarnsAndClosesTheFile()
+        Dim main As frmFenreTia = Start()
+        main.OpenDta({WriteBmd(Segs, Vars, 4), WriteBmd(Segs, Vars, 4, Seed.AddMinutes(30))})
+        main.SelectAll()
+        Dim output As String = TempName(".bmd")
+        FileNames.Enqueue(output)
+        main.mnuExtractDifferences.PerformClick()
+        Assert.Contains("The times in the second BMD file are not the same as in the first.", Messages)
+        Dim written As New clsDataSource(output)
+        Assert.Equal(3, written.NumSegments)
+        written.Close()
         Finish(main)
     End Sub
 
