@@ -108,14 +108,17 @@ Partial Public Class frmFenreTia
                                            Parallel.For(0, numSegs + 1, Sub(s As Integer)
                                                                             For v As Integer = 0 To numVars
                                                                                 Dim delta As Single = conc1(s, v) - conc0(s, v)
-                                                                                ' Segments run in parallel, so the maximum and its place are checked and set together.
-                                                                                SyncLock lstDta
-                                                                                    If Math.Abs(delta) > Math.Abs(maxDeltaVar) Then
-                                                                                        maxDeltaVar = delta
-                                                                                        maxSegInx = s
-                                                                                        maxSegVar = v
-                                                                                    End If
-                                                                                End SyncLock
+                                                                                ' Segments run in parallel, so a larger difference is checked again and set,
+                                                                                ' with its place, under the lock; smaller ones never take it.
+                                                                                If Math.Abs(delta) > Math.Abs(maxDeltaVar) Then
+                                                                                    SyncLock lstDta
+                                                                                        If Math.Abs(delta) > Math.Abs(maxDeltaVar) Then
+                                                                                            maxDeltaVar = delta
+                                                                                            maxSegInx = s
+                                                                                            maxSegVar = v
+                                                                                        End If
+                                                                                    End SyncLock
+                                                                                End If
                                                                             Next
                                                                         End Sub)
                                            ' Cancellation is checked once per time step, so a step
