@@ -1326,6 +1326,15 @@ Public Class clsBMD : Implements IDisposable
         'of the file temporarily, but you could still recover in some way in the event of a power outage, even if
         'the file was corrupted by missing data for the last incompleted segment that was being flushed.
 
+        ' A file opened for reading has no writer, so its read-only stream is swapped for a
+        ' read-write one.
+        If _BW Is Nothing Then
+            _File.Close()
+            _File = New FileStream(_FileName, FileMode.Open, FileAccess.ReadWrite, FileShare.Read, BufferSize_Large, FileOptions.RandomAccess)
+            _BR = New BinaryReader(_File, System.Text.Encoding.ASCII)
+            _BW = New BinaryWriter(_File, System.Text.Encoding.ASCII)
+        End If
+
         Dim totalLength As Int64 = CLng(_Header.NumTimes) * _Header.NumSegments * _Header.NumVars * 4
         Dim availMem As UInt64 = Math.Min(My.Computer.Info.AvailablePhysicalMemory, 2000000000.0)
         Debug.Print("avail mem (GB): " & availMem / 1000000000)
@@ -1357,6 +1366,8 @@ Public Class clsBMD : Implements IDisposable
         OptTimer.Interval = 100
 
         For page As Integer = 0 To numPages - 1
+            ' With few times the doubled page count can pass the last time.
+            If page * pageTimes >= _Header.NumTimes Then Exit For
             RaiseEvent Progress("Optimizing file...", (page * 100) / numPages)
             Application.DoEvents()
 
