@@ -268,33 +268,33 @@ Public Class frmCalcAggregate
         If ini.GetSectionNames.Contains(SettingName) = False Then Return False
 
         With dgSegments
-            Dim rcwhash As New Dictionary(Of String, String)
+            Dim savedValues As New Dictionary(Of String, String)
             Dim vals() As String = ini.GetKeyText(SettingName, .Name).Split(";")
             For Each v As String In vals
                 Dim item() As String = v.Split(",")
                 ' Dictionary.Add throws if the same name occurs twice in the stored text.
-                If item.Length = 2 Then rcwhash.Add(item(0), item(1))
+                If item.Length = 2 Then savedValues.Add(item(0), item(1))
             Next
 
             For n As Integer = 0 To .RowCount - 1
                 ' A segment with no saved entry gets DBNull, which leaves it out of every group.
-                If rcwhash.ContainsKey(.Item(0, n).Value) Then .Item(1, n).Value = rcwhash(.Item(0, n).Value) Else .Item(1, n).Value = DBNull.Value
+                If savedValues.ContainsKey(.Item(0, n).Value) Then .Item(1, n).Value = savedValues(.Item(0, n).Value) Else .Item(1, n).Value = DBNull.Value
             Next
         End With
         With dgVariables
             ' The current cell is being edited (EditOnEnter); ending that edit first keeps its
             ' editor from writing the old operation back over the loaded one.
             .EndEdit()
-            Dim rcwhash As New Dictionary(Of String, String)
+            Dim savedValues As New Dictionary(Of String, String)
             Dim vals() As String = ini.GetKeyText(SettingName, .Name).Split(";")
             For Each v As String In vals
                 Dim item() As String = v.Split(",")
-                If item.Length = 2 Then rcwhash.Add(item(0), item(1))
+                If item.Length = 2 Then savedValues.Add(item(0), item(1))
             Next
 
             For n As Integer = 0 To .RowCount - 1
                 ' A variable with no saved entry keeps its current operation.
-                If rcwhash.ContainsKey(.Item(0, n).Value) Then .Item(1, n).Value = rcwhash(.Item(0, n).Value)
+                If savedValues.ContainsKey(.Item(0, n).Value) Then .Item(1, n).Value = savedValues(.Item(0, n).Value)
             Next
         End With
         ' cboAggregation is set before the month and day combos. Its change handler loads the
@@ -438,9 +438,9 @@ Public Class frmCalcAggregate
                 Next
 
                 ' Now do the aggregation
-                Dim NewClass As New InterpTimeSeries
+                Dim aggregated As New InterpTimeSeries
                 Dim TimeBlock As DateTime = agg.Keys(0)
-                With NewClass
+                With aggregated
                     Select Case aggtype
                         Case enumAggregate.None
                         Case enumAggregate.Hour : TimeBlock = New DateTime(TimeBlock.Year, TimeBlock.Month, TimeBlock.Day, TimeBlock.Hour, 0, 0)
@@ -495,7 +495,7 @@ Public Class frmCalcAggregate
                             ' TimeBlock. End uses TimeBlock itself.
                             Case enumAggregate.Growing : assigndate = Choose(cboAssignedDateTime.SelectedIndex + 1, New DateTime(TimeBlock.Year - 1, cboMonth1.SelectedIndex + 1, cboDay1.SelectedIndex + 1), New DateTime(TimeBlock.Year - 1, cboMonth1.SelectedIndex + 1, cboDay1.SelectedIndex + 1), TimeBlock)
                         End Select
-                        NewClass.Add(assigndate, SumConc)
+                        aggregated.Add(assigndate, SumConc)
                         ' With no aggregation each sample keeps its own time, and the loop ends after the last.
                         If aggtype = enumAggregate.None Then If TimeBlock = agg.Keys.Last Then Exit Do Else TimeBlock = agg.Keys(agg.IndexOfKey(TimeBlock) + 1)
                         ' The block that passes the last sample is still added before this check,
@@ -508,7 +508,7 @@ Public Class frmCalcAggregate
                     ' uses the same aggregation settings.
                     If bmd Is Nothing Then
                         ' Define the class and write everything to it
-                        bmd = New clsBMD(bmdfn, True, 1970, False, NewClass.Count, segments.Count, variables.Count)
+                        bmd = New clsBMD(bmdfn, True, 1970, False, aggregated.Count, segments.Count, variables.Count)
                         With bmd
                             .BypassBoundsChecking = True
                             For isegs As Integer = 0 To segments.Count - 1
@@ -518,14 +518,14 @@ Public Class frmCalcAggregate
                                 .VarName(ivar) = variables.Keys(ivar)
                                 .VarUnits(ivar) = dta.VarUnits(dta.VarIndex(.VarName(ivar)))
                             Next
-                            For r As Integer = 0 To NewClass.Count - 1
-                                .Time(r) = NewClass.Keys(r)
+                            For r As Integer = 0 To aggregated.Count - 1
+                                .Time(r) = aggregated.Keys(r)
                             Next
                         End With
                     End If
-                    For r As Integer = 0 To NewClass.Count - 1
+                    For r As Integer = 0 To aggregated.Count - 1
                         ' Index order is variable, segment, time row.
-                        bmd(c, i, r) = NewClass.Values(r)
+                        bmd(c, i, r) = aggregated.Values(r)
                     Next
 
                 End With

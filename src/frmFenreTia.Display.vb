@@ -158,10 +158,10 @@ Partial Public Class frmFenreTia
                 Dim sData As New DataVisualization.Charting.Series(lstVariables.Text)
                 sData.MarkerStyle = DataVisualization.Charting.MarkerStyle.None
                 sData.ChartType = DataVisualization.Charting.SeriesChartType.Line
-                Dim isgIndex As Integer = .SegmentIndex(lstSegments.Text)
-                Dim ivaIndex As Integer = .VarIndex(lstVariables.Text)
+                Dim segIndex As Integer = .SegmentIndex(lstSegments.Text)
+                Dim varIndex As Integer = .VarIndex(lstVariables.Text)
                 ' -1 means the selected name is not in the dataset, and no series is added.
-                If isgIndex = -1 Or ivaIndex = -1 Then Exit Sub
+                If segIndex = -1 Or varIndex = -1 Then Exit Sub
                 Dim tBegIndex As Long = .TimeIndex(dtStarting.Value)
                 Dim tEndIndex As Long = .TimeIndex(dtEnding.Value)
                 Dim tIncrement As Long = Math.Max(1, (tEndIndex - tBegIndex) / 1000)
@@ -171,9 +171,9 @@ Partial Public Class frmFenreTia
                 Dim sw1 As New Stopwatch : sw1.Start()
                 ' The whole series for one variable and segment is read once, then indexed by
                 ' time.
-                Dim CF() As Single = .Conc(ivaIndex, isgIndex)
-                Dim DFB() As Single = Nothing
-                If IsCalculated Then DFB = lstDta(1).Conc(ivaIndex, isgIndex)
+                Dim concs() As Single = .Conc(varIndex, segIndex)
+                Dim secondConcs() As Single = Nothing
+                If IsCalculated Then secondConcs = lstDta(1).Conc(varIndex, segIndex)
                 For itime As Long = tBegIndex To tEndIndex Step tIncrement
                     ' DoEvents below lets a tab switch run ResetTab, which sets IsCancelled. The
                     ' loop then ends early, and the points gathered so far are still charted.
@@ -183,10 +183,10 @@ Partial Public Class frmFenreTia
                         ' Difference points stop at the second file's last time. Each value is the
                         ' second file's value less the current dataset's.
                         If itime <= lstDta(1).NumTimes - 1 Then
-                            sData.Points.AddXY(lstDta(1).Time(itime), DFB(itime) - CF(itime))
+                            sData.Points.AddXY(lstDta(1).Time(itime), secondConcs(itime) - concs(itime))
                         End If
                     Else
-                        sData.Points.AddXY(.Time(itime), CF(itime))
+                        sData.Points.AddXY(.Time(itime), concs(itime))
                     End If
                     ' This is the percent of the range done. For example, step 50 of 0..199 gives
                     ' 25. The bar and DoEvents are touched only when the whole percent changes.

@@ -19,36 +19,34 @@ Partial Public Class frmFenreTia
 #Region " Private Subroutines "
 
     Private Async Sub ResetInfo()
-        Dim tvInfo As TreeView
-        Dim ftpSize As Double
-        Dim ftpIdentifier As String
-        Dim ndDescr As TreeNode, ndSegs As TreeNode, ndVars As TreeNode, ndTImes As TreeNode, ndFlows As TreeNode
+        Dim fileSize As Double
+        Dim sizeUnit As String
+        Dim ndDescr As TreeNode, ndSegs As TreeNode, ndVars As TreeNode, ndTimes As TreeNode, ndFlows As TreeNode
         Dim varNum As Long
 
         Try
             ' The info tree is rebuilt only when the first tab is selected.
             If TabControl1.SelectedIndex = 0 Then
-                tvInfo = Me.tvInfo
                 tvInfo.Nodes.Clear()
 
                 ' The tree is cleared before this check, so it stays empty when no file is loaded.
                 If dta Is Nothing Then Exit Sub
 
                 tvInfo.Nodes.Add(String.Format("Filename: {0}", dta.FileName))
-                ftpSize = My.Computer.FileSystem.GetFileInfo(dta.FileName).Length
-                ftpIdentifier = "B"
+                fileSize = My.Computer.FileSystem.GetFileInfo(dta.FileName).Length
+                sizeUnit = "B"
                 ' Each step divides by 1024 only while the size is still above 1024. For example,
                 ' 5,000,000 bytes becomes 4,882.81 KB and then 4.77 MB.
-                If ftpSize > 1024 Then
-                    ftpSize /= 1024 : ftpIdentifier = "KB"
+                If fileSize > 1024 Then
+                    fileSize /= 1024 : sizeUnit = "KB"
                 End If
-                If ftpSize > 1024 Then
-                    ftpSize /= 1024 : ftpIdentifier = "MB"
+                If fileSize > 1024 Then
+                    fileSize /= 1024 : sizeUnit = "MB"
                 End If
-                If ftpSize > 1024 Then
-                    ftpSize /= 1024 : ftpIdentifier = "GB"
+                If fileSize > 1024 Then
+                    fileSize /= 1024 : sizeUnit = "GB"
                 End If
-                tvInfo.Nodes.Add(String.Format("File Size: {0:N2} {1}", ftpSize, ftpIdentifier))
+                tvInfo.Nodes.Add(String.Format("File Size: {0:N2} {1}", fileSize, sizeUnit))
                 tvInfo.Nodes.Add(String.Format("File is Optimized: {0}", IIf(dta.IsOptimized, "Yes", "No")))
                 tvInfo.Nodes.Add(String.Format("Data Stored in RAM: {0}", IIf(dta.IsInRAM, "Yes", "No")))
                 ' Only HYD and BMD2 data show a descriptions node.
@@ -72,9 +70,9 @@ Partial Public Class frmFenreTia
                     End If
                 Next
                 ndVars = Nothing
-                ndTImes = tvInfo.Nodes.Add(String.Format("Times: {0}", dta.NumTimes.ToString("N0")))
-                ndTImes.Nodes.Add("Stand by...")
-                ndTImes = Nothing
+                ndTimes = tvInfo.Nodes.Add(String.Format("Times: {0}", dta.NumTimes.ToString("N0")))
+                ndTimes.Nodes.Add("Stand by...")
+                ndTimes = Nothing
                 ' This is the total count, not values read. For example, 100 segments × 5
                 ' variables × 24 times gives 12,000.
                 tvInfo.Nodes.Add(String.Format("Values: {0}", (dta.NumSegments * dta.NumVars * dta.NumTimes).ToString("N0")))
@@ -86,9 +84,9 @@ Partial Public Class frmFenreTia
 
                 Dim k = 0
                 If (lstDta.Count > 0) AndAlso IsCalculated Then
-                    Dim maxDeltaVar As Single = 0
-                    Dim maxSegInx As Integer = -1
-                    Dim maxSegVar As Integer = -1
+                    Dim maxDelta As Single = 0
+                    Dim maxSegIndex As Integer = -1
+                    Dim maxVarIndex As Integer = -1
 
                     IsCancelled = False
                     ' Compare the first two loaded files off the UI thread. The largest difference in
@@ -110,12 +108,12 @@ Partial Public Class frmFenreTia
                                                                                 Dim delta As Single = conc1(s, v) - conc0(s, v)
                                                                                 ' Segments run in parallel, so a larger difference is checked again and set,
                                                                                 ' with its place, under the lock; smaller ones never take it.
-                                                                                If Math.Abs(delta) > Math.Abs(maxDeltaVar) Then
+                                                                                If Math.Abs(delta) > Math.Abs(maxDelta) Then
                                                                                     SyncLock lstDta
-                                                                                        If Math.Abs(delta) > Math.Abs(maxDeltaVar) Then
-                                                                                            maxDeltaVar = delta
-                                                                                            maxSegInx = s
-                                                                                            maxSegVar = v
+                                                                                        If Math.Abs(delta) > Math.Abs(maxDelta) Then
+                                                                                            maxDelta = delta
+                                                                                            maxSegIndex = s
+                                                                                            maxVarIndex = v
                                                                                         End If
                                                                                     End SyncLock
                                                                                 End If
@@ -131,14 +129,13 @@ Partial Public Class frmFenreTia
                     ' maximum is never shown.
                     If IsCalculated And Not IsCancelled Then
                         Dim strMsg As String = "Files identical"
-                        ' maxSegVar stays -1 when no value in file 1 differs from file 0 at any
+                        ' maxVarIndex stays -1 when no value in file 1 differs from file 0 at any
                         ' compared time.
-                        If Not maxSegVar = -1 Then strMsg = dta.VarName(maxSegVar) & " at " & dta.SegmentName(maxSegInx)
-                        tvInfo.Nodes.Add(String.Format("{0}: {1:N3} ({2})", "Max. Difference:", maxDeltaVar, strMsg))
+                        If Not maxVarIndex = -1 Then strMsg = dta.VarName(maxVarIndex) & " at " & dta.SegmentName(maxSegIndex)
+                        tvInfo.Nodes.Add(String.Format("{0}: {1:N3} ({2})", "Max. Difference:", maxDelta, strMsg))
                     End If
                 End If
 
-                tvInfo = Nothing
             End If
         Catch ex As Exception
             ErrorMsg("", ex)

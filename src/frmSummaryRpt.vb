@@ -249,7 +249,7 @@ Public Class frmSummaryRpt
                         Dim errorstats As New structErrorStats  'If both data arrays are loaded, this is used to report differences between them
                         For i As Integer = 0 To 1
                             If dta(i) Is Nothing Then Exit For
-                            Dim sngarr As New List(Of Double)
+                            Dim concs As New List(Of Double)
                             Dim startindex As Long, endindex As Long
                             With dta(i)
                                 Dim j As Long
@@ -259,37 +259,37 @@ Public Class frmSummaryRpt
                                 startindex = Math.Min(.NumTimes, .TimeIndex(FenreTiaForm.dtStarting.Value))
                                 endindex = Math.Min(.NumTimes - 1, .TimeIndex(FenreTiaForm.dtEnding.Value))
                                 For j = startindex To endindex
-                                    sngarr.Add(.Conc(.VarIndex(Parameter), .SegmentIndex(Station), j))
+                                    concs.Add(.Conc(.VarIndex(Parameter), .SegmentIndex(Station), j))
                                 Next
                             End With
                             With stats(i)
-                                CalcStats(sngarr.ToArray, .Sum, .Mean, .StdDev, .Count, .Min, .Max, .ContainsNAN)
+                                CalcStats(concs.ToArray, .Sum, .Mean, .StdDev, .Count, .Min, .Max, .ContainsNAN)
                                 ' Checked before the second CalcStats call, so it reflects the
                                 ' first call's NAN flag.
                                 If .ContainsNAN Then ContainsNAN = True 'Ensure that, even with multiple datasets, if any of them is NAN, we get the message
-                                CalcStats(sngarr.ToArray, .Percentiles)
+                                CalcStats(concs.ToArray, .Percentiles)
                                 If chkFlowWeighted.Checked Or chkGeoMeans.Checked Then
                                     With dta(i)
                                         Dim sum_weight As Double = 0.0, sum_wtdconc As Double = 0.0, sum_logconc As Double = 0.0, sum_logconcwtd As Double = 0.0
-                                        For j As Integer = 0 To sngarr.Count - 1
+                                        For j As Integer = 0 To concs.Count - 1
                                             Dim Weight As Double = .Conc(.VarIndex(cboFlow.Text), .SegmentIndex(Station), startindex + j)
                                             sum_weight += Weight
-                                            sum_wtdconc += sngarr(j) * Weight
+                                            sum_wtdconc += concs(j) * Weight
                                             ' Zero or negative values are replaced by 1, so their
                                             ' log is 0. They add nothing to the log sums but still
                                             ' count in the divisor. Example: 10, 1000 and 0 give
                                             ' logs 1, 3 and 0, so the mean log is 4/3 and the
                                             ' geomean is about 21.5.
-                                            If sngarr(j) <= 0 Then ContainsZeros = True
-                                            sum_logconc += Math.Log10(IIf(sngarr(j) <= 0, 1, sngarr(j)))
-                                            sum_logconcwtd += Math.Log10(IIf(sngarr(j) <= 0, 1, sngarr(j))) * Weight
+                                            If concs(j) <= 0 Then ContainsZeros = True
+                                            sum_logconc += Math.Log10(IIf(concs(j) <= 0, 1, concs(j)))
+                                            sum_logconcwtd += Math.Log10(IIf(concs(j) <= 0, 1, concs(j))) * Weight
                                         Next
                                         ' This is Double division and raises no exception: a total
                                         ' weight of 0 gives NaN or infinity in the report.
                                         wtdmean(i) = sum_wtdconc / sum_weight
                                         ' With no values in range this is 0/0, so the geomean is
                                         ' NaN.
-                                        geomean(i) = Math.Pow(10, sum_logconc / sngarr.Count)
+                                        geomean(i) = Math.Pow(10, sum_logconc / concs.Count)
                                         wtdgeomean(i) = Math.Pow(10, sum_logconcwtd / sum_weight)
                                     End With
                                 End If
