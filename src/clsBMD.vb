@@ -239,7 +239,7 @@ Public Class clsBMD : Implements IDisposable
                     _File.Seek(locConc, SeekOrigin.Begin)
 
                     Try
-                        byte_array = New Byte((_Header.NumTimes * _Header.NumSegments * _Header.NumVars * 4) - 1) {}
+                        byte_array = New Byte((_Header.NumTimes * _Header.NumSegments * _Header.NumVars * ConcSize) - 1) {}
                         ' _Conc(time, segment, variable) is stored row-major in the same order as
                         ' the file block, which lets one BlockCopy move the whole block.
                         Buffer.BlockCopy(_Conc, 0, byte_array, 0, byte_array.Length)
@@ -263,7 +263,7 @@ Public Class clsBMD : Implements IDisposable
 
                 Try
                     ' _Times must hold at least NumTimes entries or BlockCopy throws.
-                    byte_array = New Byte((_Header.NumTimes * 8) - 1) {}
+                    byte_array = New Byte((_Header.NumTimes * TimeSize) - 1) {}
                     Buffer.BlockCopy(_Times, 0, byte_array, 0, byte_array.Length)
                     _BW.Write(byte_array, 0, byte_array.Length)
                 Catch ex As OutOfMemoryException
@@ -358,7 +358,7 @@ Public Class clsBMD : Implements IDisposable
         'locations at end are for segment names
 
         Return locSegmentNames + (_Header.NumSegments * SegNameSize) + _
-            (segIndex + varIndex * _Header.NumSegments) * _Header.NumTimes * 4
+            (segIndex + varIndex * _Header.NumSegments) * _Header.NumTimes * ConcSize
 
     End Function
 
@@ -419,7 +419,7 @@ Public Class clsBMD : Implements IDisposable
                 ' The third dimension holds min at 0 and max at 1, matching the interleaved pairs
                 ' in the file.
                 Dim TempMinMaxs(,,) As Single = New Single(.NumVars - 1, .NumSegments - 1, 1) {}
-                Dim byte_array() As Byte = New Byte((2 * .NumVars * .NumSegments * 4) - 1) {}
+                Dim byte_array() As Byte = New Byte((2 * .NumVars * .NumSegments * ConcSize) - 1) {}
                 _BR.Read(byte_array, 0, byte_array.Length)
                 Buffer.BlockCopy(byte_array, 0, TempMinMaxs, 0, byte_array.Length)
 
@@ -589,7 +589,7 @@ Public Class clsBMD : Implements IDisposable
             Dim byte_array() As Byte = Nothing
             Try
                 ReDim _Times(.NumTimes - 1)
-                byte_array = New Byte((.NumTimes * 8) - 1) {}
+                byte_array = New Byte((.NumTimes * TimeSize) - 1) {}
                 _BR.Read(byte_array, 0, byte_array.Length)
                 Buffer.BlockCopy(byte_array, 0, _Times, 0, byte_array.Length)
             Catch ex As OutOfMemoryException
@@ -620,7 +620,7 @@ Public Class clsBMD : Implements IDisposable
 
             Dim byte_array() As Byte = Nothing
             Try
-                byte_array = New Byte((.NumVars * .NumSegments * .NumTimes * 4) - 1) {}
+                byte_array = New Byte((.NumVars * .NumSegments * .NumTimes * ConcSize) - 1) {}
                 _BR.Read(byte_array, 0, byte_array.Length)
                 Buffer.BlockCopy(byte_array, 0, _Conc, 0, byte_array.Length)
             Catch ex As OutOfMemoryException
@@ -796,7 +796,7 @@ Public Class clsBMD : Implements IDisposable
 
             ' Same order as the file block. With 3 segments and 2 variables, time 2, segment 1,
             ' variable 0 lies at locConc + ((2*3 + 1)*2 + 0)*4 = locConc + 56.
-            Dim Position As Long = locConc + (((CLng(TimeIndex) * _Header.NumSegments) + SegIndex) * _Header.NumVars + VarIndex) * 4
+            Dim Position As Long = locConc + (((CLng(TimeIndex) * _Header.NumSegments) + SegIndex) * _Header.NumVars + VarIndex) * ConcSize
 
             ' With KeepFileOpen false the file may have been closed; it is reopened read-only
             ' before seeking.
@@ -816,7 +816,7 @@ Public Class clsBMD : Implements IDisposable
                 ' NumTimes grows to TimeIndex + 1 below.
                 CheckIndices(VarIndex, SegIndex)
 
-                Dim Position As Long = locConc + (((CLng(TimeIndex) * _Header.NumSegments) + SegIndex) * _Header.NumVars + VarIndex) * 4
+                Dim Position As Long = locConc + (((CLng(TimeIndex) * _Header.NumSegments) + SegIndex) * _Header.NumVars + VarIndex) * ConcSize
                 _File.Seek(Position, SeekOrigin.Begin)
                 _BW.Write(value)
                 RecalcMinMax(VarIndex, SegIndex, value)
@@ -869,11 +869,11 @@ Public Class clsBMD : Implements IDisposable
 
                 ' Variables are innermost in the file, so the NumVars values of one segment and
                 ' time are contiguous.
-                _File.Seek(locConc + (((CLng(TimeIndex) * .NumSegments) + SegIndex) * .NumVars) * 4, SeekOrigin.Begin)
+                _File.Seek(locConc + (((CLng(TimeIndex) * .NumSegments) + SegIndex) * .NumVars) * ConcSize, SeekOrigin.Begin)
 
                 Dim byte_array() As Byte = Nothing
 
-                byte_array = New Byte((.NumVars * 4) - 1) {}
+                byte_array = New Byte((.NumVars * ConcSize) - 1) {}
                 _BR.Read(byte_array, 0, byte_array.Length)
                 Buffer.BlockCopy(byte_array, 0, ret, 0, byte_array.Length)
 
@@ -895,11 +895,11 @@ Public Class clsBMD : Implements IDisposable
 
                 CheckIndices(, SegIndex)
 
-                _File.Seek(locConc + (((CLng(TimeIndex) * _Header.NumSegments) + SegIndex) * _Header.NumVars) * 4, SeekOrigin.Begin)
+                _File.Seek(locConc + (((CLng(TimeIndex) * _Header.NumSegments) + SegIndex) * _Header.NumVars) * ConcSize, SeekOrigin.Begin)
 
-                Dim byte_array() As Byte = New Byte((_Header.NumVars * 4) - 1) {}
+                Dim byte_array() As Byte = New Byte((_Header.NumVars * ConcSize) - 1) {}
                 ' value must have at least NumVars entries.
-                Buffer.BlockCopy(value, 0, byte_array, 0, _Header.NumVars * 4)
+                Buffer.BlockCopy(value, 0, byte_array, 0, _Header.NumVars * ConcSize)
                 _BW.Write(byte_array)
 
                 For i As Integer = 0 To _Header.NumVars - 1
@@ -938,14 +938,14 @@ Public Class clsBMD : Implements IDisposable
             ' at the current stream position, so without ForceSeek slices must be requested in
             ' order 0, 1, 2... with no other reads or writes in between.
             If (TimeIndex = 0 OrElse ForceSeek) Then
-                _File.Seek(locConc + (CLng(TimeIndex) * _Header.NumSegments * _Header.NumVars * 4), SeekOrigin.Begin)
+                _File.Seek(locConc + (CLng(TimeIndex) * _Header.NumSegments * _Header.NumVars * ConcSize), SeekOrigin.Begin)
             End If
 
             Static byte_array() As Byte
 
             Try
                 If (byte_array Is Nothing) Then
-                    byte_array = New Byte((_Header.NumVars * _Header.NumSegments * 4) - 1) {}
+                    byte_array = New Byte((_Header.NumVars * _Header.NumSegments * ConcSize) - 1) {}
                 End If
                 _BR.Read(byte_array, 0, byte_array.Length)
                 Buffer.BlockCopy(byte_array, 0, timeSlice, 0, byte_array.Length)
@@ -971,13 +971,13 @@ Public Class clsBMD : Implements IDisposable
                 ' Same sequential rule as the getter: without ForceSeek each slice is written
                 ' right after the previous one.
                 If (TimeIndex = 0 OrElse ForceSeek) Then
-                    _File.Seek(locConc + (CLng(TimeIndex) * _Header.NumSegments * _Header.NumVars * 4), SeekOrigin.Begin)
+                    _File.Seek(locConc + (CLng(TimeIndex) * _Header.NumSegments * _Header.NumVars * ConcSize), SeekOrigin.Begin)
                 End If
 
                 Static byte_array() As Byte
                 Try
                     If (byte_array Is Nothing) Then
-                        byte_array = New Byte((_Header.NumVars * _Header.NumSegments * 4) - 1) {}
+                        byte_array = New Byte((_Header.NumVars * _Header.NumSegments * ConcSize) - 1) {}
                     End If
                     Buffer.BlockCopy(value, 0, byte_array, 0, byte_array.Length)
                     _BW.Write(byte_array, 0, byte_array.Length)
@@ -1312,7 +1312,7 @@ Public Class clsBMD : Implements IDisposable
 
     Private Property IsFileOpen As Boolean = False
 
-#Region " Optimization (haven't made much progress; always hangs due to locking issues )"
+#Region " Optimization "
 
     Private OptPercentComplete As Integer
     Private WithEvents OptTimer As Timer
@@ -1321,7 +1321,7 @@ Public Class clsBMD : Implements IDisposable
 
         'The method below does optimization in place, with no safeguards against an interrupted process, and it
         'is a source of locking issues. Given that optimization is a one-time operation, may be prudent to write
-        'to a baseprogram file and rename (you would need 3 times the storage capacity of the file temporarily).
+        'to a temporary file and rename (you would need 3 times the storage capacity of the file temporarily).
         'An even safer option is to write to a separate folder (again, you would need 3 times the storage capacity
         'of the file temporarily, but you could still recover in some way in the event of a power outage, even if
         'the file was corrupted by missing data for the last incompleted segment that was being flushed.
@@ -1335,7 +1335,7 @@ Public Class clsBMD : Implements IDisposable
             _BW = New BinaryWriter(_File, System.Text.Encoding.ASCII)
         End If
 
-        Dim totalLength As Int64 = CLng(_Header.NumTimes) * _Header.NumSegments * _Header.NumVars * 4
+        Dim totalLength As Int64 = CLng(_Header.NumTimes) * _Header.NumSegments * _Header.NumVars * ConcSize
         Dim availMem As UInt64 = Math.Min(My.Computer.Info.AvailablePhysicalMemory, 2000000000.0)
         Debug.Print("avail mem (GB): " & availMem / 1000000000)
         availMem = Math.Min(availMem, 2000000000.0)
@@ -1347,7 +1347,7 @@ Public Class clsBMD : Implements IDisposable
         numPages *= 2
         Debug.Print("numpages: " & numPages)
         Dim pageTimes As Long = CInt((_Header.NumTimes / numPages) + 1)
-        Dim pageLength As Long = pageTimes * _Header.NumSegments * _Header.NumVars * 4
+        Dim pageLength As Long = pageTimes * _Header.NumSegments * _Header.NumVars * ConcSize
 
         Dim bigWatch As New Stopwatch()
         bigWatch.Start()
@@ -1357,7 +1357,7 @@ Public Class clsBMD : Implements IDisposable
         deep.Start()
 
         Dim pageConc(pageTimes - 1, _Header.NumSegments - 1, _Header.NumVars - 1) As Single
-        Dim byte_array(pageConc.Length * 4) As Byte
+        Dim byte_array(pageConc.Length * ConcSize) As Byte
         Dim array(pageTimes - 1) As Single
         Dim writingIndex As Integer = 0
         Dim writingMax As Integer = numPages * _Header.NumVars
@@ -1374,13 +1374,13 @@ Public Class clsBMD : Implements IDisposable
             Debug.Print("Starting page " & page)
             deep.Restart()
             Debug.Print("Seek/Read")
-            _File.Seek(locConc + (page * (pageTimes * _Header.NumSegments * _Header.NumVars * 4)), SeekOrigin.Begin)
+            _File.Seek(locConc + (page * (pageTimes * _Header.NumSegments * _Header.NumVars * ConcSize)), SeekOrigin.Begin)
 
             ' The last page is shorter. Only length bytes and segTimes values per series are
             ' moved; leftover values in pageConc are not written.
             Dim length As Long = Math.Min(pageLength, totalLength - (page * pageLength))
             Dim segTimes As Integer = Math.Min(pageTimes, _Header.NumTimes - (page * pageTimes))
-            Dim byte_array2(segTimes * 4 - 1) As Byte
+            Dim byte_array2(segTimes * ConcSize - 1) As Byte
             _BR.Read(byte_array, 0, length)
             Buffer.BlockCopy(byte_array, 0, pageConc, 0, length)
             Debug.Print("Write")
@@ -1400,7 +1400,7 @@ Public Class clsBMD : Implements IDisposable
                     Buffer.BlockCopy(array, 0, byte_array2, 0, byte_array2.Length)
 
                     'write data
-                    _File.Seek(locOptimized(seg, var) + (page * pageTimes * 4), SeekOrigin.Begin)
+                    _File.Seek(locOptimized(seg, var) + (page * pageTimes * ConcSize), SeekOrigin.Begin)
                     _BW.Write(byte_array2, 0, byte_array2.Length)
                 Next
 
@@ -1434,7 +1434,7 @@ Public Class clsBMD : Implements IDisposable
         ' value per time step and raises Progress for each.
         If IsOptimized() Then
 
-            Dim byte_array() As Byte = New Byte((ret.Length * 4) - 1) {}
+            Dim byte_array() As Byte = New Byte((ret.Length * ConcSize) - 1) {}
 
             'read optimized data stored in blocks along segments/variables
             _File.Seek(locOptimized(SegIndex, VarIndex), SeekOrigin.Begin)
