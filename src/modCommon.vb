@@ -18,15 +18,15 @@ Module modCommon
     Friend HelpProvider As New HelpProvider
 
 
-    ''' <object>Graphics object to write text on</param>
-    ''' <text>Text to draw</param>
-    ''' <X>Left coordinate of where to draw text</param>
-    ''' <Y>Top coordinate of where to draw text</param>
-    ''' <AngleCCW>Text rotation (counter-clockwise increments from horizontal)</param>
-    ''' <HorizontalAlignment>Defaults to vbNear (left-justified). Use vbMiddle for center-justified;
-    ''' vbFar for right-justified. </param>
-    ''' <VerticalAlignment> Defaults to vbNear (top-justified). Use vbMiddle for  middle-justified;
-    ''' vbFar for bottom-justified. </param>
+    ''' <param name="g">Graphics object to write text on</param>
+    ''' <param name="Text">Text to draw</param>
+    ''' <param name="X">Left coordinate of where to draw text</param>
+    ''' <param name="Y">Top coordinate of where to draw text</param>
+    ''' <param name="AngleCCW">Text rotation (counter-clockwise increments from horizontal)</param>
+    ''' <param name="HorizontalAlignment">Defaults to StringAlignment.Near (left-justified). Use StringAlignment.Center for center-justified;
+    ''' StringAlignment.Far for right-justified. </param>
+    ''' <param name="VerticalAlignment">Defaults to StringAlignment.Near (top-justified). Use StringAlignment.Center for middle-justified;
+    ''' StringAlignment.Far for bottom-justified. </param>
     <DebuggerStepThrough()>
     Friend Sub DrawText(ByVal g As Drawing.Graphics, ByVal Text As String, ByVal X As Integer, ByVal Y As Integer,
                  Optional ByVal AngleCCW As Single = 0,
@@ -128,7 +128,7 @@ Module modCommon
     Friend Function StringSplit(ByVal StringToSplit As String,
                                 ByVal SeparatorString As String,
                                 Optional RemoveEmptyEntries As Boolean = False) As String()
-        Dim s As String() = CType(StringToSplit.Replace(SeparatorString, "`").Split(New Char() {"`"c}, IIf(RemoveEmptyEntries, StringSplitOptions.RemoveEmptyEntries, StringSplitOptions.None)), String())
+        Dim s As String() = StringToSplit.Replace(SeparatorString, "`").Split(New Char() {"`"c}, IIf(RemoveEmptyEntries, StringSplitOptions.RemoveEmptyEntries, StringSplitOptions.None))
         For i As Integer = 0 To s.Length - 1
             s(i) = s(i).Trim
         Next
