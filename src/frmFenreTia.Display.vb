@@ -270,38 +270,38 @@ Partial Public Class frmFenreTia
         Dim FileFormat As Integer = 0
         Dim batchIni As New WRDB.IniFile.clsIniFile(FenreTiaFile, False)
         Dim Section As String = "General"
-        Dim in1 As String = batchIni.GetKeyText(Section, "Input")
-        If String.IsNullOrEmpty(in1) OrElse Not My.Computer.FileSystem.FileExists(in1) Then
-            Call WarningMsg("Input file was not found: {0}", in1)
+        Dim inFile As String = batchIni.GetKeyText(Section, "Input")
+        If String.IsNullOrEmpty(inFile) OrElse Not My.Computer.FileSystem.FileExists(inFile) Then
+            Call WarningMsg("Input file was not found: {0}", inFile)
             Exit Sub
         Else
-            Call OpenDta(in1)
+            Call OpenDta(inFile)
         End If
         outFile = batchIni.GetKeyText(Section, "Output")
         ' CInt raises an exception when FileFormat is missing or not numeric.
         FileFormat = CInt(batchIni.GetKeyText(Section, "FileFormat"))
-        Dim seg As String = batchIni.GetKeyText(Section, "Segments")
+        Dim keyText As String = batchIni.GetKeyText(Section, "Segments")
         lstSegments.ClearSelected()
         ' Segments and Variables are comma-separated exact names. Names not found in the lists are
         ' ignored.
-        Dim Segs() As String = seg.Split(","c)
+        Dim Segs() As String = keyText.Split(","c)
         For i As Integer = 0 To lstSegments.Items.Count - 1
             If Segs.Contains(CStr(lstSegments.Items(i))) Then lstSegments.SetSelected(i, True)
         Next
-        seg = batchIni.GetKeyText(Section, "Variables")
+        keyText = batchIni.GetKeyText(Section, "Variables")
         lstVariables.ClearSelected()
-        Dim lstVars() As String = seg.Split(","c)
+        Dim lstVars() As String = keyText.Split(","c)
         For i As Integer = 0 To lstVariables.Items.Count - 1
             If lstVars.Contains(CStr(lstVariables.Items(i))) Then lstVariables.SetSelected(i, True)
         Next
-        seg = batchIni.GetKeyText(Section, "Dates")
-        Dim lstSeg() As String = seg.Split(","c)
+        keyText = batchIni.GetKeyText(Section, "Dates")
+        Dim lstDates() As String = keyText.Split(","c)
         ' Dates must be exactly two comma-separated values, each accepted by IsDate.
-        If lstSeg.Length <> 2 OrElse Not IsDate(lstSeg(0)) OrElse Not IsDate(lstSeg(1)) Then
-            Call WarningMsg("Invalid entry for dates: {0}", seg)
+        If lstDates.Length <> 2 OrElse Not IsDate(lstDates(0)) OrElse Not IsDate(lstDates(1)) Then
+            Call WarningMsg("Invalid entry for dates: {0}", keyText)
             Exit Sub
         End If
-        dtStarting.Value = CDate(lstSeg(0)) : dtEnding.Value = CDate(lstSeg(1))
+        dtStarting.Value = CDate(lstDates(0)) : dtEnding.Value = CDate(lstDates(1))
         strOperation = batchIni.GetKeyText(Section, "Operation").ToUpper
         Select Case strOperation
             Case "EXTRACT"

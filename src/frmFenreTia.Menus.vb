@@ -64,15 +64,15 @@ Partial Public Class frmFenreTia
                     ' last time. For example, if the previous file ends at 3/31 18:00, this row
                     ' starts at 4/1 00:00.
                     For i = 0 To lst.Count - 1
-                        Dim hi As Integer = lst.ElementAt(i).Value
-                        .DataGridView(0, i).Value = Path.GetFileName(lstDta(hi).FileName)
+                        Dim fileIndex As Integer = lst.ElementAt(i).Value
+                        .DataGridView(0, i).Value = Path.GetFileName(lstDta(fileIndex).FileName)
                         If i = 0 Then
-                            .DataGridView(1, i).Value = lstDta(hi).Time(0)
+                            .DataGridView(1, i).Value = lstDta(fileIndex).Time(0)
                         Else
                             Dim prev As Integer = lst.ElementAt(i - 1).Value
                             .DataGridView(1, i).Value = lstDta(prev).Time(lstDta(prev).NumTimes - 1).Date.AddDays(1)
                         End If
-                        .DataGridView(2, i).Value = lstDta(hi).Time(lstDta(hi).NumTimes - 1)
+                        .DataGridView(2, i).Value = lstDta(fileIndex).Time(lstDta(fileIndex).NumTimes - 1)
                     Next
                     ' The first file always starts at its own first time, so that cell cannot be
                     ' edited.
@@ -87,16 +87,15 @@ Partial Public Class frmFenreTia
                     Dim intCountSelectedSegments As Long = 0
                     Dim intCountSelectedVars As Long = 0
                     Dim intCountTimes As Long = 0
-                    Dim lngSelectedSegments As Long = 0
-                    Dim lngSelectedVars As Long = 0
+                    Dim lngValues As Long = 0
+                    Dim lngMaxValues As Long = 0
                     GetNumSelected(intCountSelectedSegments, intCountSelectedVars, intCountTimes, _
-                                   lngSelectedSegments, lngSelectedVars)
+                                   lngValues, lngMaxValues)
                     Dim intCumTimes As Integer = 0
                     ' Both arrays are indexed by the file's position in lstDta, not by its
-                    ' chronological position. NumIndices holds the last index to copy, not a
-                    ' count.
+                    ' chronological position.
                     Dim StartIndex(lstDta.Count - 1) As Integer
-                    Dim NumIndices(lstDta.Count - 1) As Integer
+                    Dim StopIndex(lstDta.Count - 1) As Integer
                     ' A file is copied from the index of its row's start date up to the last time, in
                     ' the same file, before the next row's start date. The last file is copied to its
                     ' final time. For example, start 0 and stop 23 adds 24 records to intCumTimes.
@@ -110,7 +109,7 @@ Partial Public Class frmFenreTia
                             If lstDta(i).Time(intStop) >= CDate(dlg.dgMerge(1, j + 1).Value) Then intStop -= 1
                         End If
                         StartIndex(i) = intStart
-                        NumIndices(i) = intStop
+                        StopIndex(i) = intStop
                         intCumTimes += intStop - intStart + 1
                     Next
                     ' The output is sized up front for the total time count and the selected
@@ -160,9 +159,9 @@ Partial Public Class frmFenreTia
                                     .VarUnits(CInt(v)) = lstDta(i).VarUnits(intVars(CInt(v)))
                                 Next
                             End If
-                            Dim ii As Integer = 0
+                            Dim lastPct As Integer = 0
                             Dim intStart As Integer = StartIndex(i)
-                            Dim intStop As Integer = NumIndices(i)
+                            Dim intStop As Integer = StopIndex(i)
                             ' The flag is reset for each file; a cancel stops the rest of the
                             ' current file's time steps and the files after it.
                             IsCancelled = False
@@ -180,15 +179,15 @@ Partial Public Class frmFenreTia
                                 Dim values As Single(,) = lstDta(i).Conc(j, j = intStart)
                                 ' Upper bounds are count minus one, giving exactly count rows and
                                 ' columns.
-                                Dim dblValues As Single(,) = New Single(CInt(intCountSelectedSegments - 1), CInt(intCountSelectedVars - 1)) {}
+                                Dim selectedValues As Single(,) = New Single(CInt(intCountSelectedSegments - 1), CInt(intCountSelectedVars - 1)) {}
                                 For idx = 0 To intSegments.Count - 1
                                     For m = 0 To intVars.Count - 1
-                                        dblValues(idx, m) = values(intSegments(idx), intVars(m))
+                                        selectedValues(idx, m) = values(intSegments(idx), intVars(m))
                                     Next
                                 Next
                                 ' intTime runs continuously across files, so each file's records
                                 ' follow the previous file's records.
-                                ds(intTime, False) = dblValues
+                                ds(intTime, False) = selectedValues
                                 intTime += 1
                                 ' This is the percentage within the current file. It never reaches
                                 ' 100 because the divisor is the record count. For example, start
@@ -197,10 +196,10 @@ Partial Public Class frmFenreTia
                                 ' The bar is updated and events are pumped only when the whole
                                 ' percentage changes. This keeps the UI responsive without pumping
                                 ' on every record.
-                                If intPct <> ii Then
+                                If intPct <> lastPct Then
                                     ProgressBar.Value = intPct
                                     Application.DoEvents()
-                                    ii = intPct
+                                    lastPct = intPct
                                 End If
                             Next
                             If IsCancelled Then Exit For
@@ -467,10 +466,10 @@ Partial Public Class frmFenreTia
                             ' section, so the batch file needs nothing from fenretia.ini.
                             If strMode = "AGGREGATE" Then
                                 ini.AddSection("LastBatch")
-                                Dim i2 As New IniFile.clsIniFile(Path.Combine( _
+                                Dim settingsIni As New IniFile.clsIniFile(Path.Combine( _
                                     My.Computer.FileSystem.SpecialDirectories.CurrentUserApplicationData, "fenretia.ini"), False)
-                                For Each str As String In i2.GetKeyNames(strLastBatch)
-                                    ini.AddKey(str, i2.GetKeyText(strLastBatch, str), "LastBatch")
+                                For Each str As String In settingsIni.GetKeyNames(strLastBatch)
+                                    ini.AddKey(str, settingsIni.GetKeyText(strLastBatch, str), "LastBatch")
                                 Next
                             End If
                             ini.Save()

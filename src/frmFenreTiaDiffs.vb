@@ -91,8 +91,8 @@ Partial Public Class frmFenreTia
             End With
             UpdateStatus("Extracting differences to " & FileName & "...")
 
-            Dim NumSegs As Long = 0, NumVars As Long = 0, NumTimes As Long = 0, NumSegsTemp As Long = 0, NumVarsTemp As Long = 0
-            GetNumSelected(NumSegs, NumVars, NumTimes, NumSegsTemp, NumVarsTemp)
+            Dim NumSegs As Long = 0, NumVars As Long = 0, NumTimes As Long = 0, NumValues As Long = 0, MaxValues As Long = 0
+            GetNumSelected(NumSegs, NumVars, NumTimes, NumValues, MaxValues)
             If FileName.ToUpper.EndsWith(".BMD") Then
 
                 ' Step indexes come from the first file. The output holds EndingIndex -
@@ -219,7 +219,7 @@ Partial Public Class frmFenreTia
                         Next
                     Else
                         For I As Integer = 0 To lstVariables.SelectedIndices.Count - 1
-                            Dim VariableNumber As String = dta.VarIndex(lstVariables.SelectedItems(I))
+                            Dim VariableNumber As Integer = dta.VarIndex(lstVariables.SelectedItems(I))
                             ' Branch_Num and River Mile are not written as variables. They become
                             ' segment metadata below.
                             If lstVariables.SelectedItems(I).ToUpper <> "BRANCH_NUM" And lstVariables.SelectedItems(I).ToUpper <> "RIVER MILE" Then
