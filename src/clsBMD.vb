@@ -184,8 +184,7 @@ Public Class clsBMD : Implements IDisposable
     ''' </summary>
     Private Function GetDate(ByVal TimeValue As Double) As Date
         'Rounds to the nearest second
-        Dim ret As Date = _SeedDate.AddDays(TimeValue)
-        Return RoundDateTime(ret)
+        Return RoundDateTime(_SeedDate.AddDays(TimeValue))
     End Function
 
     ''' <summary>
@@ -1288,13 +1287,12 @@ Public Class clsBMD : Implements IDisposable
     Private Function RoundDateTime(ByVal Original As Date) As Date
         ' Half a second or more rounds up; milliseconds are dropped.
         If Original.Millisecond >= 500 Then Original = Original.AddSeconds(1)
-        Dim ret As New Date(Original.Year, _
-                            Original.Month, _
-                            Original.Day, _
-                            Original.Hour, _
-                            Original.Minute, _
-                            Original.Second)
-        Return ret
+        Return New Date(Original.Year, _
+                        Original.Month, _
+                        Original.Day, _
+                        Original.Hour, _
+                        Original.Minute, _
+                        Original.Second)
     End Function
 
     Private _KeepFileOpen As Boolean = False

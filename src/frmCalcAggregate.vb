@@ -27,7 +27,7 @@ Public Class frmCalcAggregate
         Growing = 8
     End Enum
     ''' <summary>
-    ''' Values are cast by number to InterpTimeSeries.enumOperation. The grid text in frmCalc_Load
+    ''' Values are cast by number to InterpTimeSeries.enumOperation. The grid text in frmCalcAggregate_Load
     ''' maps to them in ExtractData.
     ''' </summary>
     Private Enum enumOperation
@@ -62,7 +62,7 @@ Public Class frmCalcAggregate
         IsCancelled = True
     End Sub
 
-    Private Sub frmCalc_Load(sender As Object, e As System.EventArgs) Handles Me.Load
+    Private Sub frmCalcAggregate_Load(sender As Object, e As System.EventArgs) Handles Me.Load
         Try
             dgvSegments = New WRDB.Controls.DGVEditor(Me.dgSegments)
             With dgvSegments

@@ -72,7 +72,7 @@ Public Class frmSummaryRpt
         Me.Close()
     End Sub
 
-    Private Sub frmCalibrationRpt_FormClosed(sender As Object, e As FormClosedEventArgs) Handles MyBase.FormClosed
+    Private Sub frmSummaryRpt_FormClosed(sender As Object, e As FormClosedEventArgs) Handles MyBase.FormClosed
         SaveWindowPos("FenreTia", Me)
     End Sub
 
@@ -80,7 +80,7 @@ Public Class frmSummaryRpt
         IsClosing = True
     End Sub
 
-    Private Sub frmCalibrationRpt_Load(sender As Object, e As EventArgs) Handles MyBase.Load
+    Private Sub frmSummaryRpt_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         GetWindowPos("FenreTia", Me)
 
         With dta(0)
